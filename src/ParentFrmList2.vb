@@ -1,0 +1,33 @@
+Partial MustInherit Class TabbedListFormBase
+	Inherits ListFormBase
+	Protected _tabControl As System.Windows.Forms.TabControl
+	Private splSql As System.Windows.Forms.Splitter
+	Friend Sub New(ByVal sett As AppConfig.GraphRequest)
+		MyBase.New(sett)
+
+		' This runs after the base constructor has loaded the list, so subclasses can add tab
+		' pages only after this point.
+		Me.InitializeTabs()
+		'SQLの設定
+		Me._tabControl.Size = New System.Drawing.Size(292, Me.Size.Height * 0.25)
+	End Sub
+
+End Class
+
+''' <summary>
+''' A page holding a read-only, docked, multiline text box for SQL text.
+''' </summary>
+Class SqlTextTabPage
+	Inherits TabPage
+	Friend _sqlTextBox As TextBox
+
+	Friend Sub New(ByVal name As String)
+		MyBase.New(name)
+		Me._sqlTextBox = New TextBox
+		Me._sqlTextBox.Multiline = True
+		Me._sqlTextBox.ReadOnly = True
+		Me._sqlTextBox.Dock = DockStyle.Fill
+		Me._sqlTextBox.ScrollBars = ScrollBars.Vertical
+		Me.Controls.Add(Me._sqlTextBox)
+	End Sub
+End Class
