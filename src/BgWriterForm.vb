@@ -24,7 +24,7 @@ Class BgWriterForm
 		End With
 	End Sub
 
-	Friend Overrides Sub AddParameters()
+	Friend Overrides Sub PrepareCommand()
 		'GRAPH用
 
 	End Sub

@@ -27,11 +27,11 @@ Friend Class BlockReadForm
     ''' <summary>
     ''' SQL パラメータ作成
     ''' </summary>
-    Friend Overrides Sub AddQueryParameters()
+    Friend Overrides Sub PrepareCommand()
 
         If Me.Target.MaxRows > 0 Then
             ' MaxRows is passed as the oid parameter. It is omitted when zero or negative.
-            Me.Command.Parameters.Add("oid", Me.Target.MaxRows)
+            Me.Command.Parameters.AddWithValue("oid", Me.Target.MaxRows)
         End If
 
     End Sub
@@ -191,10 +191,9 @@ Friend Class BlockReadForm
             ' treated as a newly seen object.
             If Me.ResultTable.Rows(p_iIndex).Item("oid") <= l_oReader("oid") Then
                 p_rowPrevData = Me.ResultTable.Rows(p_iIndex)
+                '  データの更新
+                Me.ResetCurrentRows(p_rowPrevData, p_sOid, p_iIndex)
                 With p_rowPrevData
-
-                    '  データの更新
-                    Me.ResetCurrentRows(p_rowPrevData, p_sOid, p_iIndex)
 
                     ' blks_read is cumulative, so the plotted value is the increase since the
                     ' previous sample. Example: total 1200 and a new reading of 1250 give

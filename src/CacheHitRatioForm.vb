@@ -25,7 +25,7 @@ Friend Class CacheHitRatioForm
         'SET Parameter
         If Target.Subject = "DB" Then
             ' Only the per-database query takes the oid parameter; the cluster query has none.
-            Command.Parameters.Add("oid", Target.RecordId)
+            Command.Parameters.AddWithValue("oid", Target.RecordId)
         End If
 
     End Sub

@@ -84,7 +84,7 @@ Partial Friend Class LoginForm
             If Me.pnlUser.Enabled Then  'ユーザー情報が有効（認証が有効）なら
                 sUser = Me.txtUser.Text.Trim 'TextBoxの左右の空白を無視する
                 If sUser.Length > 0 Then     'ユーザー以外の入力があった場合
-                    AppConfig.BlankText &= "User=" & sUser & ";"
+                    AppConfig.BlankText &= "User Id=" & sUser & ";"
                 Else
                     sMsg &= ",ユーザー"
                 End If
@@ -108,7 +108,7 @@ Partial Friend Class LoginForm
                 sDB = "Database=" & AppConfig.ScratchText & ";"
             End If
             If Me.chkSSL.Checked Then
-                AppConfig.BlankText &= "SSL=True;"
+                AppConfig.BlankText &= "SSL Mode=Require;"
             End If
             ' Always appended, so every Open makes a new physical connection rather than taking
             ' one from the Npgsql pool.
@@ -120,7 +120,7 @@ Partial Friend Class LoginForm
                 Dim col As New System.Data.DataColumn
                 col.ColumnName = AppConfig.ScratchText
                 ' The connection string is BlankText followed by the database part, for example
-                ' "User=postgres;Password=x;Server=db1;Port=5432;SSL=True;Pooling=False;Database=template1;".
+                ' "User Id=postgres;Password=x;Server=db1;Port=5432;SSL Mode=Require;Pooling=False;Database=template1;".
                 ' An empty database field adds nothing.
                 cn.ConnectionString = AppConfig.BlankText & sDB
                 cn.Open()                       '接続
@@ -157,24 +157,27 @@ Partial Friend Class LoginForm
             Dim iEx As Exception = ne.InnerException
             If iEx Is Nothing Then
                 Dim sCode As String = ""
-                ' The SQLSTATE is shown only when the server sent one. The title is "PGSQL-<code>
-                ' : message", or "PGSQL : message" without a code.
-                If ne.Code <> "" Then
-                    sCode = "-" & ne.Code
-                End If
+                Dim sText As String = ne.Message
+                ' The SQLSTATE is shown only when the server sent one, as a PostgresException. The
+                ' title is "PGSQL-<code> : message", or "PGSQL : message" without a code.
+                Dim pe As Npgsql.PostgresException = TryCast(ne, Npgsql.PostgresException)
+                If pe IsNot Nothing Then
+                    sCode = "-" & pe.SqlState
+                    sText = pe.MessageText
                 System.Console.WriteLine("ToString=" & ne.ToString & System.Environment.NewLine & _
                                          System.Environment.NewLine & _
-                                         "BaseMessage=" & ne.BaseMessage & System.Environment.NewLine & _
-                                         "Code=" & ne.Code & System.Environment.NewLine & _
-                                         "Detail=" & ne.Detail & System.Environment.NewLine & _
-                                         "File=" & ne.File & System.Environment.NewLine & _
-                                         "Hint=" & ne.Hint & System.Environment.NewLine & _
-                                         "Line=" & ne.Line & System.Environment.NewLine & _
-                                         "Position=" & ne.Position & System.Environment.NewLine & _
-                                         "Routine=" & ne.Routine & System.Environment.NewLine & _
-                                         "Severity=" & ne.Severity & System.Environment.NewLine & _
-                                         "Where=" & ne.Where)
-                System.Windows.Forms.MessageBox.Show("PGSQL" & sCode & " : " & ne.BaseMessage, _
+                                         "BaseMessage=" & pe.MessageText & System.Environment.NewLine & _
+                                         "Code=" & pe.SqlState & System.Environment.NewLine & _
+                                         "Detail=" & pe.Detail & System.Environment.NewLine & _
+                                         "File=" & pe.File & System.Environment.NewLine & _
+                                         "Hint=" & pe.Hint & System.Environment.NewLine & _
+                                         "Line=" & pe.Line & System.Environment.NewLine & _
+                                         "Position=" & pe.Position & System.Environment.NewLine & _
+                                         "Routine=" & pe.Routine & System.Environment.NewLine & _
+                                         "Severity=" & pe.Severity & System.Environment.NewLine & _
+                                         "Where=" & pe.Where)
+                End If
+                System.Windows.Forms.MessageBox.Show("PGSQL" & sCode & " : " & sText, _
                                                      "Error", _
                                                      System.Windows.Forms.MessageBoxButtons.OK, _
                                                      System.Windows.Forms.MessageBoxIcon.Hand)
@@ -284,7 +287,7 @@ Partial Friend Class LoginForm
         Catch fnex As System.IO.FileNotFoundException
             ' A missing config file is normal before the first save and is ignored. Only a missing
             ' file under another name is reported.
-            If Not fnex.FileName.EndsWith("\" & LoginForm.MC_CONFIGFILENAME) Then
+            If Not fnex.FileName.EndsWith(System.IO.Path.DirectorySeparatorChar & LoginForm.MC_CONFIGFILENAME) Then
                 System.Windows.Forms.MessageBox.Show(fnex.Message, _
                                                 "エラー", _
                                                 System.Windows.Forms.MessageBoxButtons.OK, _
@@ -325,7 +328,7 @@ Partial Friend Class LoginForm
                     Case "user"
                         Me.txtUser.Text = xpN.Current.Value
                     Case "password"
-                        Me.txtUser.Text = xpN.Current.Value
+                        Me.txtPassword.Text = xpN.Current.Value
                     Case "hostname"
                         Me.txtHostName.Text = xpN.Current.Value
                     Case "port"
@@ -532,6 +535,16 @@ Partial Friend Class LoginForm
         ' SelectedIndexChanged, which loads that alias.
         Dim iIndex As Integer = cbo.FindStringExact(cbo.Text)
         cbo.SelectedIndex = iIndex
+    End Sub
+
+    ''' <summary>
+    ''' Enter in the alias box selects the alias whose name was typed, as leaving the box does.
+    ''' </summary>
+    Private Sub selectItemOnEnter(ByVal cbo As System.Windows.Forms.ComboBox, _
+                                  ByVal e As System.Windows.Forms.KeyEventArgs)
+        If e.KeyCode = System.Windows.Forms.Keys.Enter Then
+            Me.SelectAliasByText(cbo)
+        End If
     End Sub
 
     Private Sub lblInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs)

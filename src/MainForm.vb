@@ -35,6 +35,45 @@ Friend Class MainForm
     Private Sub AfterInitialize()
     End Sub
 
+    ''' <summary>
+    ''' The server node with the cluster views under it, then one DatabaseNode per database that
+    ''' accepts connections. Each database's connection is put in SettingsTable before its node
+    ''' is made, since DatabaseNode looks it up there.
+    ''' </summary>
+    Private Sub InitializeTree()
+        Dim login As Npgsql.NpgsqlConnection = AppConfig.SettingsTable(AppConfig.ScratchText)
+        Dim server As New MonitorNode(login.Host & ":" & login.Port, 0)
+        server.QueryKey = "DBCLUSTER"
+        server.Nodes.Add(New CacheHitRatioNode())
+        server.Nodes.Add(New PhysicalBlocksReadNode())
+        server.Nodes.Add(New LogicalBlocksReadNode())
+        server.Nodes.Add(New BackendsNode())
+        If AppConfig.GetVersionNumber() >= 8.3 Then
+            server.Nodes.Add(New BgWriterNode())
+        End If
+
+        Dim databases As New List(Of KeyValuePair(Of String, Long))
+        Using cmd As New Npgsql.NpgsqlCommand("select oid, datname from pg_database where datallowconn order by datname", login)
+            Using rd As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
+                While rd.Read()
+                    databases.Add(New KeyValuePair(Of String, Long)(rd.GetString(1), Convert.ToInt64(rd.GetValue(0))))
+                End While
+            End Using
+        End Using
+        For Each db As KeyValuePair(Of String, Long) In databases
+            If Not AppConfig.SettingsTable.ContainsKey(db.Key) Then
+                Dim builder As New Npgsql.NpgsqlConnectionStringBuilder(AppConfig.BlankText)
+                builder.Database = db.Key
+                AppConfig.SettingsTable.Add(db.Key, New Npgsql.NpgsqlConnection(builder.ConnectionString))
+            End If
+            server.Nodes.Add(New DatabaseNode(db.Key, db.Value))
+        Next
+
+        Me.tvMain.ImageList = AppConfig.IconList
+        Me.tvMain.Nodes.Add(server)
+        server.Expand()
+    End Sub
+
 #Region " Menu Actions "
 	Private Sub toolbar_clicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs)
 		Dim tag_Name As Object = e.Button.Tag
@@ -248,7 +287,7 @@ Friend Class MainForm
 			End If
 		Catch exceptObj As FileNotFoundException
 			' A missing options file is expected and is not reported. Other missing files are.
-			If Not exceptObj.FileName.EndsWith("\" & AppConfig.OptionFileName) Then AppConfig.ShowError(exceptObj, "")
+			If Not exceptObj.FileName.EndsWith(Path.DirectorySeparatorChar & AppConfig.OptionFileName) Then AppConfig.ShowError(exceptObj, "")
 		Catch exceptObj As Exception
 			AppConfig.ShowError(exceptObj, "")
 		Finally

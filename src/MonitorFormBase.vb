@@ -25,6 +25,7 @@ Friend MustInherit Class MonitorFormBase
 
     ''' <summary>サブフォームの基本設定コンストラクター</summary>
     Friend Sub New(ByVal item As AppConfig.GraphRequest)
+        Target = item
     End Sub
 
     ''' <summary>アイテム</summary>
@@ -201,7 +202,7 @@ Friend MustInherit Class MonitorFormBase
         ' = 2 is the last index.
         For aGen As Integer = 0 To CInt(valuepair.Length / valuepair.Rank - 1)
             ' The parameters go onto ScalarCommand, so that command must already exist.
-            ScalarCommand.Parameters.Add(valuepair(aGen, 0), valuepair(aGen, 1))
+            ScalarCommand.Parameters.AddWithValue(valuepair(aGen, 0), valuepair(aGen, 1))
         Next
     End Sub
 
@@ -221,11 +222,17 @@ Friend MustInherit Class MonitorFormBase
             ' One space width is added to the result as padding. For example, a longest text
             ' of 80 px plus a 4 px space gives 84.
             size = Convert.ToInt32(Math.Ceiling(gra.MeasureString(" ", .Font).Width))
-            ' This is late bound, so DataSource must be a DataTable that has the
-            ' HeaderFieldName column.
-            rowCount = .DataSource.Rows.Count
+            ' DataSource is a DataTable, or a DataView over one, that has the HeaderFieldName
+            ' column.
+            Dim rows As DataRowCollection
+            If TypeOf .DataSource Is DataView Then
+                rows = CType(.DataSource, DataView).Table.Rows
+            Else
+                rows = CType(.DataSource, DataTable).Rows
+            End If
+            rowCount = rows.Count
             For i = 0 To rowCount - 1
-                cellText = .DataSource.Rows(i)(HeaderFieldName).ToString()
+                cellText = rows(i)(HeaderFieldName).ToString()
                 Dim width As SizeF = gra.MeasureString(cellText, .Font)
                 intWidth = Convert.ToInt32(Math.Ceiling(width.Width))
                 If sizemax < intWidth Then

@@ -217,6 +217,17 @@ Partial Friend Class OptionForm
     End Sub
 
     ''' <summary>
+    ''' 一覧のフォントを選ぶ
+    ''' </summary>
+    Private Sub cmdFontExt_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.dlgFont.Font = MyClass.graphFont
+        If Me.dlgFont.ShowDialog() = DialogResult.OK Then
+            MyClass.graphFont = Me.dlgFont.Font
+            Me.txtFont.Text = MyClass.graphFont.Name & ", " & MyClass.graphFont.SizeInPoints & "pt"
+        End If
+    End Sub
+
+    ''' <summary>
     ''' ヘルプメニュー選択
     ''' </summary>
     Private Sub frmOption_HelpRequested(ByVal sender As Object, ByVal e As System.Windows.Forms.HelpEventArgs)

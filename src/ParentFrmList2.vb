@@ -12,6 +12,20 @@ Partial MustInherit Class TabbedListFormBase
 		Me._tabControl.Size = New System.Drawing.Size(292, Me.Size.Height * 0.25)
 	End Sub
 
+	''' <summary>
+	''' The tab control is docked below the grid, with the splitter splSql between them.
+	''' </summary>
+	Private Sub InitializeTabs()
+		Me._tabControl = New System.Windows.Forms.TabControl
+		Me._tabControl.Dock = System.Windows.Forms.DockStyle.Bottom
+		Me.splSql = New System.Windows.Forms.Splitter
+		Me.splSql.Dock = System.Windows.Forms.DockStyle.Bottom
+		Me.Controls.Add(Me.splSql)
+		Me.Controls.Add(Me._tabControl)
+		' The filling grid is docked last, into the space the others leave.
+		Me._grid.BringToFront()
+	End Sub
+
 End Class
 
 ''' <summary>

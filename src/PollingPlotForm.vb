@@ -209,24 +209,6 @@ Friend MustInherit Class PollingPlotForm
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Recursively sets "current" to 0 for each row whose oid is below item_current. It expects
-    ''' a00 to be ResultTable.Rows(DataCounter), rows sorted by ascending oid, and a row with
-    ''' oid &gt;= item_current to exist.
-    ''' </summary>
-    Friend Sub ClearOldRows(ByRef a00 As DataRow, ByRef item_current As String, ByRef DataCounter As Long)
-
-        If (Convert.ToInt64(a00.Item("oid")) < Convert.ToInt64(item_current)) Then
-            a00 = ResultTable.Rows(CInt(DataCounter))
-            a00.Item("current") = 0
-            DataCounter += 1
-
-            a00 = ResultTable.Rows(CInt(DataCounter))
-            ClearOldRows(a00, item_current, DataCounter)
-        End If
-
-    End Sub
-
     Friend Overridable Sub ConfigureGrid()
 
     End Sub

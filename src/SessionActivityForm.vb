@@ -42,9 +42,9 @@ Class SessionActivityForm
 		End If
 	End Sub
 
-	Friend Overrides Sub AddParameters()
+	Friend Overrides Sub PrepareCommand()
 		'SQL文用データの抽出
-		Me.Command.Parameters.Add("oid", Me.Target.RecordId)
+		Me.Command.Parameters.AddWithValue("oid", Me.Target.RecordId)
 	End Sub
 
 	Friend Overrides Sub DefineColumns()

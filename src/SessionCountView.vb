@@ -21,9 +21,9 @@ Class SessionCountView
     ''' Only a single-database view is filtered by oid. A cluster view runs the query without
     ''' parameters and gets every database.
     ''' </summary>
-    Friend Overrides Sub AddParameters()
+    Friend Overrides Sub PrepareCommand()
         If Target.Subject = "DB" Then
-            Command.Parameters.Add("oid", Target.RecordId)
+            Command.Parameters.AddWithValue("oid", Target.RecordId)
         End If
     End Sub
 

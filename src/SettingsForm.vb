@@ -10,11 +10,11 @@ Class SettingsForm
 		'GRAPH用
 		Me.ResourceName = "settings"
 
-		Me._gridTableStyle.GridColumnStyles("name").Width = AppConfig.MeasureColumnWidth(Me._grid, "name")
+		Me._gridTableStyle.GridColumnStyles("name").Width = MeasureColumnWidth(Me._grid, "name")
 		' DefineColumns has already run from the base constructor, so these column styles exist
 		' here. category and desc exist only from version 8, so every use needs the same check.
 		If AppConfig.GetVersionNumber() >= 8 Then
-			Me._gridTableStyle.GridColumnStyles("category").Width = AppConfig.MeasureColumnWidth(Me._grid, "category")
+			Me._gridTableStyle.GridColumnStyles("category").Width = MeasureColumnWidth(Me._grid, "category")
 			Me._gridTableStyle.GridColumnStyles("desc").Width = Me._gridTableStyle.GridColumnStyles("desc").Width * 2
 		End If
 	End Sub

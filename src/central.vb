@@ -43,11 +43,20 @@ Class LockMonitorForm
         Me.RefreshDetails()
     End Sub
 
+    ''' <summary>
+    ''' Shows the selected row's current_query in the SQL tab.
+    ''' </summary>
+    Friend Overrides Sub RefreshDetails()
+        If Me._grid.CurrentRowIndex >= 0 Then
+            Me.mSQLTextTab._sqlTextBox.Text = AppConfig.NormalizeNewlines(CType(Me._grid.Item(Me._grid.CurrentRowIndex, Me._gridTableStyle.GridColumnStyles.IndexOf(Me._gridTableStyle.GridColumnStyles("current_query"))), String))
+        End If
+    End Sub
+
 
     'データベース取得用のコマンドオブジェクトにパラメータの追加
-    Friend Overrides Sub DBAccessAddParam()
+    Friend Overrides Sub PrepareCommand()
         'oidパラメータを追加
-        Me.Command.Parameters.Add("oid", (Me.Target.RecordId))
+        Me.Command.Parameters.AddWithValue("oid", (Me.Target.RecordId))
     End Sub
 
     'グリッドのスタイル設定時のカラムの追加設定
@@ -289,8 +298,8 @@ Class BufferCacheForm
 
         ' Looking up a style by mapping name needs the nspname and relname styles to exist already
         ' when this line runs.
-        Me._gridTableStyle.GridColumnStyles.Item("nspname").Width = AppConfig.MeasureColumnWidth(Me._grid, "nspname")
-        Me._gridTableStyle.GridColumnStyles.Item("relname").Width = AppConfig.MeasureColumnWidth(Me._grid, "relname")
+        Me._gridTableStyle.GridColumnStyles.Item("nspname").Width = MeasureColumnWidth(Me._grid, "nspname")
+        Me._gridTableStyle.GridColumnStyles.Item("relname").Width = MeasureColumnWidth(Me._grid, "relname")
     End Sub
 
 
@@ -383,9 +392,9 @@ Class BufferCacheForm
     End Sub
 
     'データベース取得用のコマンドオブジェクトにパラメータの追加
-    Friend Overrides Sub DBAccessAddParam()
+    Friend Overrides Sub PrepareCommand()
         'oidパラメータを追加
-        Me.Command.Parameters.Add("oid", (Me.Target.RecordId))
+        Me.Command.Parameters.AddWithValue("oid", (Me.Target.RecordId))
     End Sub
 
 End Class

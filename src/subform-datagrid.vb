@@ -60,6 +60,17 @@ Friend Class RightAlignedColumn
         sf.Dispose()
 
     End Sub
+
+    ''' <summary>
+    ''' The cell text: NullText for a null value, otherwise the value in the column's Format.
+    ''' </summary>
+    Private Function fb(ByVal value As Object) As String
+        If value Is Nothing OrElse IsDBNull(value) Then Return Me.NullText
+        If TypeOf value Is IFormattable AndAlso Me.Format <> "" Then
+            Return CType(value, IFormattable).ToString(Me.Format, Me.FormatInfo)
+        End If
+        Return value.ToString()
+    End Function
 End Class
 
 Friend Class PlainColumn

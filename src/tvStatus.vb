@@ -90,7 +90,8 @@ Friend Class DatabaseNode
 
             ' Opens the connection only if it is not already open. An exception from Open
             ' propagates out of the constructor.
-            If (conn.State <> ConnectionState.Open) Then
+            Dim opened As Boolean = (conn.State <> ConnectionState.Open)
+            If opened Then
                 conn.Open()
             End If
 
@@ -109,8 +110,10 @@ Friend Class DatabaseNode
             Catch ex As Exception
                 hasBufferCache = False
             End Try
-            ' The connection is closed even when it was already open before this constructor ran.
-            conn.Close()
+            ' Only a connection opened here is closed; one already open stays open for its users.
+            If opened Then
+                conn.Close()
+            End If
         End If
 
         'イメージ設定
