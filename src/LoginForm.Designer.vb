@@ -225,7 +225,6 @@ Partial Class LoginForm
         '
         'cmdLogin
         '
-        Me.cmdLogin.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdLogin.Location = New System.Drawing.Point(24, 8)
         Me.cmdLogin.Name = "cmdLogin"
         Me.cmdLogin.Size = New System.Drawing.Size(80, 23)

@@ -59,10 +59,10 @@ Partial Friend Class LoginForm
     Private Sub frmLogin_Closing(ByVal sender As Object, _
                                  ByVal e As System.ComponentModel.CancelEventArgs) _
                                  Handles MyBase.Closing
-        ' Keeps the dialog open after a failed login or a validation message. cmdLogin carries
-        ' DialogResult.OK, so without this it would close anyway. Resetting BlankText matters
-        ' because cmdLogin_Click only appends to it. Clearing fChanged lets the next close, such
-        ' as Cancel, go through.
+        ' Keeps the dialog open after a failed login or a validation message. cmdLogin_Click
+        ' closes the dialog after every try, with OK only when the login succeeded. Resetting
+        ' BlankText matters because cmdLogin_Click only appends to it. Clearing fChanged lets
+        ' the next close, such as Cancel, go through.
         e.Cancel = Me.fChanged
         If Me.fChanged Then
             AppConfig.BlankText = ""
@@ -139,6 +139,7 @@ Partial Friend Class LoginForm
                     cmCT.ExecuteNonQuery()
                 Catch ne As Npgsql.NpgsqlException
                 End Try
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Else
                 System.Windows.Forms.MessageBox.Show(sMsg.Substring(1) & "を入力してください。", _
                                                     "Error", _
@@ -250,6 +251,8 @@ Partial Friend Class LoginForm
             Me.fChanged = True
         Finally
             Me.Cursor = System.Windows.Forms.Cursors.Default
+            ' A failed try closes too, so that the Closing handler keeps the dialog open.
+            If Me.fChanged Then Me.Close()
         End Try
     End Sub
 

@@ -46,7 +46,6 @@ Partial Friend Class RegistrationForm
         'cmdOK
         '
         Me.cmdOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOK.Location = New System.Drawing.Point(224, 72)
         Me.cmdOK.Name = "cmdOK"
         Me.cmdOK.TabIndex = 2

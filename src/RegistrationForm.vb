@@ -79,6 +79,7 @@ Friend Class RegistrationForm
                 AppConfig.MaxPoints = 60
                 AppConfig.RefreshInterval = CInt(2000)
                 cancelClose = False
+                DialogResult = DialogResult.OK
             Else
                 MessageBox.Show(bk, bo, _
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -92,6 +93,8 @@ Friend Class RegistrationForm
             cancelClose = True
             Exit Sub
         Finally
+            ' A failed try closes too, so that frmr_Closing keeps the dialog open.
+            If cancelClose Then Close()
             'CryptoStreamが閉じられるときに
             'FileStreamも一緒に閉じられる
             Try

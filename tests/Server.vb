@@ -1,0 +1,57 @@
+Imports Npgsql
+
+''' <summary>
+''' The throwaway server that tests/run starts: its port and password come from TEST_PGPORT and
+''' TEST_PGPASSWORD, and it holds the databases testdb (with pg_buffercache and table t1) and
+''' otherdb.
+''' </summary>
+Friend Module Server
+    Friend ReadOnly Host As String = If(Environment.GetEnvironmentVariable("TEST_PGHOST"), "127.0.0.1")
+    Friend ReadOnly Port As String = If(Environment.GetEnvironmentVariable("TEST_PGPORT"), "5432")
+    Friend ReadOnly Password As String = If(Environment.GetEnvironmentVariable("TEST_PGPASSWORD"), "postgres")
+
+    ''' <summary>Fills the login dialog as a user does.</summary>
+    Friend Sub Fill(ByVal login As LoginForm, ByVal host As String, ByVal port As String, ByVal user As String, ByVal password As String)
+        Find(Of TextBox)(login, "txtHostName").Text = host
+        Find(Of TextBox)(login, "txtPort").Text = port
+        Find(Of TextBox)(login, "txtUser").Text = user
+        Find(Of TextBox)(login, "txtPassword").Text = password
+    End Sub
+
+    Friend Sub ClickLogin(ByVal login As LoginForm)
+        Find(Of Button)(login, "cmdLogin").PerformClick()
+    End Sub
+
+    ''' <summary>Logs in afresh through the login dialog; True when it closed with OK.</summary>
+    Friend Function LogIn() As Boolean
+        AppConfig.SettingsTable.Clear()
+        AppConfig.BlankText = ""
+        Messages.Clear()
+        Dim dialog As LoginForm = Nothing
+        Run(Sub() dialog = New LoginForm)
+        Return ShowDialogWith(dialog, Sub() Fill(dialog, Host, Port, "postgres", Password), Sub() ClickLogin(dialog)) = DialogResult.OK
+    End Function
+
+    ''' <summary>Logs in and opens the main window, as the program's start does.</summary>
+    Friend Function OpenMainForm() As MainForm
+        Run(Sub()
+                If AppConfig.MainForm IsNot Nothing Then AppConfig.MainForm.Dispose()
+            End Sub)
+        Assert.True(LogIn(), String.Join(" / ", Messages))
+        Run(Sub()
+                AppConfig.MainForm = New MainForm
+                AppConfig.MainForm.Show()
+            End Sub)
+        Return AppConfig.MainForm
+    End Function
+
+    ''' <summary>Runs SQL on its own connection to a database of the server.</summary>
+    Friend Function Scalar(ByVal database As String, ByVal sql As String) As Object
+        Using conn As New NpgsqlConnection("Host=" & Host & ";Port=" & Port & ";Username=postgres;Password=" & Password & ";Database=" & database & ";Pooling=false")
+            conn.Open()
+            Using cmd As New NpgsqlCommand(sql, conn)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+End Module

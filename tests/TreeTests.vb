@@ -1,0 +1,51 @@
+Imports System.IO
+
+Public Class TreeTests
+
+    Private Shared Function Keys(ByVal nodes As TreeNodeCollection) As String()
+        Return nodes.Cast(Of MonitorNode)().Select(Function(n) n.QueryKey).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TreeHoldsServerViewsAndEachDatabase()
+        Dim main As MainForm = Server.OpenMainForm()
+        Run(Sub()
+                Dim tree As TreeView = Find(Of TreeView)(main, "tvMain")
+                Assert.Equal(1, tree.Nodes.Count)
+                Dim serverNode As MonitorNode = CType(tree.Nodes(0), MonitorNode)
+                Assert.Equal("DBCLUSTER", serverNode.QueryKey)
+                Assert.Equal(Server.Host & ":" & Server.Port, serverNode.Text)
+                Dim views As String() = Keys(serverNode.Nodes).Where(Function(k) k <> "DB").ToArray()
+                Assert.Equal({"GCacheHitRatio", "GPhysicalBlocksRead", "GLogicalBlocksRead", "GBackends", "GBgwriter"}, views)
+
+                Dim databases As Dictionary(Of String, DatabaseNode) = serverNode.Nodes.OfType(Of DatabaseNode)().ToDictionary(Function(n) n.Text)
+                Assert.Contains("testdb", databases.Keys)
+                Assert.Contains("otherdb", databases.Keys)
+                Assert.DoesNotContain("template0", databases.Keys)
+                Assert.Equal(CLng(Server.Scalar("postgres", "select oid from pg_database where datname = 'testdb'")), databases("testdb").NodeId)
+                ' pg_buffercache is installed in testdb only.
+                Dim common As String() = {"LSettings", "GCacheHitRatio", "GPhysicalBlocksRead", "GLogicalBlocksRead", "GBackends", "LSessionActivity", "LLock"}
+                Assert.Equal(common.Concat({"LBufferCache"}).ToArray(), Keys(databases("testdb").Nodes))
+                Assert.Equal(common, Keys(databases("otherdb").Nodes))
+                ' Each database has its connection; the login one stays open for the about dialog.
+                Assert.Contains("otherdb", AppConfig.SettingsTable.Keys)
+                Assert.Equal(ConnectionState.Open, AppConfig.SettingsTable("template1").State)
+            End Sub)
+        Assert.Empty(Messages)
+    End Sub
+
+    <Fact>
+    Public Sub LicenceCheckFailsWithoutValidLicenceFile()
+        Dim licence As String = AppConfig.AppDirectory & System.Text.Encoding.Unicode.GetString(AppConfig.DataFileNameBytes) & AppConfig.ProviderCode
+        File.Delete(licence)
+        Assert.False(AppConfig.CheckLicense())
+        Try
+            File.WriteAllBytes(licence, System.Text.Encoding.Unicode.GetBytes("someone" & Environment.NewLine & "0123456789ABCDEF" & Environment.NewLine))
+            Assert.False(AppConfig.CheckLicense())
+            Assert.Equal("", AppConfig.UserName)
+        Finally
+            File.Delete(licence)
+        End Try
+    End Sub
+
+End Class
