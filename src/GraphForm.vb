@@ -60,11 +60,16 @@ Friend MustInherit Class GraphForm
         Me._refreshTimer = New System.Timers.Timer(AppConfig.RefreshInterval)
         Me._refreshTimer.SynchronizingObject = Me
         AddHandler Me._refreshTimer.Elapsed, AddressOf Me.OnRefreshTimerElapsed
+        ' 値が変わっても凡例は描き直されないので、更新の後で描き直す
+        AddHandler Me._refreshTimer.Elapsed, AddressOf Me.OnLegendChanged
         Me._refreshTimer.Enabled = True
         Try
             Me.OpenReader("/sqls/graph/" & Me.Target.Category & "/" & Me.Target.Subject & "/")
             ' 失敗した時はタイマーを止める
             Me.LoadGraphData()
+            ' 凡例の行が揃ってから結び直す。Mono では表示前に行が増えると先頭の行が隠れる。
+            Me.LegendGrid.DataSource = Nothing
+            Me.LegendGrid.DataSource = Me.ResultTable
         Catch ex As Exception
             Me._refreshTimer.Enabled = False
             AppConfig.ShowError(ex, "")
@@ -94,6 +99,10 @@ Friend MustInherit Class GraphForm
         If Me.mouseRow >= 0 AndAlso Me.mouseRow < Me.ResultTable.Rows.Count Then
             Me.OnPositionChanged(Me.mouseRow)
         End If
+    End Sub
+
+    Private Sub OnLegendChanged(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+        Me.LegendGrid.Invalidate()
     End Sub
 
     Protected Overrides Sub OnClosed(ByVal e As EventArgs)

@@ -28,7 +28,6 @@ MustInherit Class ListFormBase
 			Me.OpenReader(FileName)
 
 			'リスト取得
-			Me._grid.DataSource = Me._resultView
 			Me._gridTableStyle.RowHeadersVisible = False
 			' The style applies only while MappingName equals the DataTable name "result".
 			Me._gridTableStyle.MappingName = "result"
@@ -38,6 +37,9 @@ MustInherit Class ListFormBase
 			' before any subclass constructor body runs. Subclasses therefore adjust widths and
 			' add handlers afterwards.
 			Me.LoadList()
+			' Bound after the rows are in: under Mono a grid that is bound while rows are added
+			' before it is shown scrolls its first row out of sight.
+			Me._grid.DataSource = Me._resultView
 
 			' Without a license the first list is still shown, but it cannot be refreshed.
 			If Not AppConfig.CheckLicense() Then
