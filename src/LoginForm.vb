@@ -574,6 +574,18 @@ Partial Friend Class LoginForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' F1 raises HelpRequested here, since Mono sends no help message for it.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, _
+                                               ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        If keyData = System.Windows.Forms.Keys.F1 Then
+            Me.OnHelpRequested(New System.Windows.Forms.HelpEventArgs(System.Windows.Forms.Control.MousePosition))
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub frmLogin_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs)
         AppConfig.ShowHelp(Me, "login.html")
     End Sub

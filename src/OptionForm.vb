@@ -228,6 +228,17 @@ Partial Friend Class OptionForm
     End Sub
 
     ''' <summary>
+    ''' F1 で HelpRequested を起こす。Mono は F1 でヘルプのメッセージを送らない。
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        If keyData = Keys.F1 Then
+            Me.OnHelpRequested(New HelpEventArgs(Control.MousePosition))
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
+    ''' <summary>
     ''' ヘルプメニュー選択
     ''' </summary>
     Private Sub frmOption_HelpRequested(ByVal sender As Object, ByVal e As System.Windows.Forms.HelpEventArgs)
