@@ -45,6 +45,42 @@ Friend Module Server
         Return AppConfig.MainForm
     End Function
 
+    ''' <summary>A connection of its own to a database of the server, as another user's session.</summary>
+    Friend Function Connect(ByVal database As String) As NpgsqlConnection
+        Dim conn As New NpgsqlConnection("Host=" & Host & ";Port=" & Port & ";Username=postgres;Password=" & Password & ";Database=" & database & ";Pooling=false")
+        conn.Open()
+        Return conn
+    End Function
+
+    ''' <summary>
+    ''' Opens the window of a database's (or, with Nothing, the server's) tree node as the tree
+    ''' does, and returns it.
+    ''' </summary>
+    Friend Function OpenView(ByVal category As String, ByVal database As String) As MonitorFormBase
+        Dim view As MonitorFormBase = Nothing
+        Run(Sub()
+                Dim serverNode As MonitorNode = CType(Find(Of TreeView)(AppConfig.MainForm, "tvMain").Nodes(0), MonitorNode)
+                Dim parent As MonitorNode = serverNode
+                If database IsNot Nothing Then
+                    parent = serverNode.Nodes.OfType(Of DatabaseNode)().First(Function(n) n.Text = database)
+                End If
+                Dim request As AppConfig.GraphRequest
+                request.Category = parent.Nodes.Cast(Of MonitorNode)().First(Function(n) n.QueryKey = category).QueryKey
+                request.Subject = parent.QueryKey
+                request.Description = parent.Text
+                request.RecordId = parent.NodeId
+                MainForm.OpenReport(request)
+                view = CType(AppConfig.MainForm.ActiveMdiChild, MonitorFormBase)
+            End Sub)
+        Return view
+    End Function
+
+    ''' <summary>The rows a window read, as a list of the values of one column.</summary>
+    Friend Function Column(ByVal view As Form, ByVal tableField As String, ByVal name As String) As List(Of String)
+        Dim table As DataTable = CType(Field(view, tableField), DataTable)
+        Return table.Rows.Cast(Of DataRow)().Select(Function(r) r(name).ToString()).ToList()
+    End Function
+
     ''' <summary>Runs SQL on its own connection to a database of the server.</summary>
     Friend Function Scalar(ByVal database As String, ByVal sql As String) As Object
         Using conn As New NpgsqlConnection("Host=" & Host & ";Port=" & Port & ";Username=postgres;Password=" & Password & ";Database=" & database & ";Pooling=false")
