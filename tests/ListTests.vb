@@ -4,7 +4,7 @@ Public Class ListTests
     Implements IDisposable
 
     Public Sub New()
-        If AppConfig.MainForm Is Nothing OrElse AppConfig.MainForm.IsDisposed Then Server.OpenMainForm()
+        Server.OpenMainForm()
         Messages.Clear()
     End Sub
 

@@ -2,7 +2,22 @@ Imports System.IO
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
+''' <summary>Each test logs in afresh; the session the other tests share is put back afterwards.</summary>
 Public Class LoginTests
+    Implements IDisposable
+
+    Private ReadOnly sessions As New Dictionary(Of String, Npgsql.NpgsqlConnection)(AppConfig.SettingsTable)
+    Private ReadOnly blank As String = AppConfig.BlankText
+    Private ReadOnly database As String = AppConfig.ScratchText
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AppConfig.SettingsTable.Clear()
+        For Each pair As KeyValuePair(Of String, Npgsql.NpgsqlConnection) In sessions
+            AppConfig.SettingsTable.Add(pair.Key, pair.Value)
+        Next
+        AppConfig.BlankText = blank
+        AppConfig.ScratchText = database
+    End Sub
 
     <Fact>
     Public Sub LoginOpensConnectionForTheLoginDatabase()

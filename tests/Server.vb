@@ -32,16 +32,18 @@ Friend Module Server
         Return ShowDialogWith(dialog, Sub() Fill(dialog, Host, Port, "postgres", Password), Sub() ClickLogin(dialog)) = DialogResult.OK
     End Function
 
-    ''' <summary>Logs in and opens the main window, as the program's start does.</summary>
+    ''' <summary>
+    ''' Logs in and opens the main window, as the program's start does, once for all tests that
+    ''' need it.
+    ''' </summary>
     Friend Function OpenMainForm() As MainForm
-        Run(Sub()
-                If AppConfig.MainForm IsNot Nothing Then AppConfig.MainForm.Dispose()
-            End Sub)
-        Assert.True(LogIn(), String.Join(" / ", Messages))
-        Run(Sub()
-                AppConfig.MainForm = New MainForm
-                AppConfig.MainForm.Show()
-            End Sub)
+        If AppConfig.MainForm Is Nothing Then
+            Assert.True(LogIn(), String.Join(" / ", Messages))
+            Run(Sub()
+                    AppConfig.MainForm = New MainForm
+                    AppConfig.MainForm.Show()
+                End Sub)
+        End If
         Return AppConfig.MainForm
     End Function
 
@@ -57,20 +59,43 @@ Friend Module Server
     ''' does, and returns it.
     ''' </summary>
     Friend Function OpenView(ByVal category As String, ByVal database As String) As MonitorFormBase
-        Dim view As MonitorFormBase = Nothing
+        Dim request As AppConfig.GraphRequest
         Run(Sub()
                 Dim serverNode As MonitorNode = CType(Find(Of TreeView)(AppConfig.MainForm, "tvMain").Nodes(0), MonitorNode)
                 Dim parent As MonitorNode = serverNode
                 If database IsNot Nothing Then
                     parent = serverNode.Nodes.OfType(Of DatabaseNode)().First(Function(n) n.Text = database)
                 End If
-                Dim request As AppConfig.GraphRequest
                 request.Category = parent.Nodes.Cast(Of MonitorNode)().First(Function(n) n.QueryKey = category).QueryKey
                 request.Subject = parent.QueryKey
                 request.Description = parent.Text
                 request.RecordId = parent.NodeId
+            End Sub)
+        Return Open(request)
+    End Function
+
+    ''' <summary>
+    ''' Opens a window through MainForm.OpenReport and returns it: the one it opened, or the one
+    ''' already open for the request.
+    ''' </summary>
+    Friend Function Open(ByVal request As AppConfig.GraphRequest) As MonitorFormBase
+        Dim view As MonitorFormBase = Nothing
+        Run(Sub()
+                Dim before As Form() = AppConfig.MainForm.MdiChildren
                 MainForm.OpenReport(request)
-                view = CType(AppConfig.MainForm.ActiveMdiChild, MonitorFormBase)
+                view = AppConfig.MainForm.MdiChildren.Except(before).Cast(Of MonitorFormBase)().SingleOrDefault()
+                If view Is Nothing Then view = before.Cast(Of MonitorFormBase)().Single(Function(f) f.TargetKey.Equals(request))
+            End Sub)
+        Return view
+    End Function
+
+    ''' <summary>Runs the action and returns the one window it opened.</summary>
+    Friend Function Opened(ByVal action As Action) As MonitorFormBase
+        Dim view As MonitorFormBase = Nothing
+        Run(Sub()
+                Dim before As Form() = AppConfig.MainForm.MdiChildren
+                action()
+                view = AppConfig.MainForm.MdiChildren.Except(before).Cast(Of MonitorFormBase)().Single()
             End Sub)
         Return view
     End Function

@@ -9,6 +9,7 @@ Public Class TreeTests
     <Fact>
     Public Sub TreeHoldsServerViewsAndEachDatabase()
         Dim main As MainForm = Server.OpenMainForm()
+        Messages.Clear()
         Run(Sub()
                 Dim tree As TreeView = Find(Of TreeView)(main, "tvMain")
                 Assert.Equal(1, tree.Nodes.Count)

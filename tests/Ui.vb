@@ -34,6 +34,7 @@ Friend Module Ui
     Friend Function ShowDialogWith(ByVal dialog As Form, ByVal ParamArray actions As Action()) As DialogResult
         Dim result As DialogResult
         Run(Sub()
+                steps.Clear()
                 For Each a As Action In actions
                     steps.Enqueue(a)
                 Next
@@ -106,6 +107,8 @@ Friend Module Ui
             host.BeginInvoke(New Action(Sub()
                                             Try
                                                 stepToRun()
+                                            Catch ex As Exception
+                                                Messages.Add("step failed: " & ex.Message)
                                             Finally
                                                 stepRunning = False
                                             End Try
