@@ -32,6 +32,7 @@ Public Class LoginTests
     <Theory>
     <InlineData("host", "port", "", "", "ユーザー,ホスト名を入力してください。")>
     <InlineData("host", "port", "postgres", "wrong", "PGSQL-28P01 : ")>
+    <InlineData("host", "port", "postgres", "", "PGSQL : No password has been provided")>
     <InlineData("host", "1", "postgres", "pw", "Connection refused")>
     <InlineData("no-such-host.invalid", "port", "postgres", "pw", "NET-11001 : ")>
     Public Sub LoginFailureIsReportedAndRetried(ByVal host As String, ByVal port As String, ByVal user As String, ByVal password As String, ByVal expected As String)
