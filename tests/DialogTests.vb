@@ -1,20 +1,7 @@
 Imports System.IO
 
 Public Class DialogTests
-    Implements IDisposable
-
-    Public Sub New()
-        Server.OpenMainForm()
-        Messages.Clear()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Run(Sub()
-                For Each child As Form In AppConfig.MainForm.MdiChildren
-                    child.Close()
-                Next
-            End Sub)
-    End Sub
+    Inherits MainWindowTest
 
     <Fact>
     Public Sub OptionsShowCurrentValuesAndCannotBeSavedUnlicensed()

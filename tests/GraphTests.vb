@@ -1,21 +1,15 @@
 Imports Npgsql
 
 Public Class GraphTests
-    Implements IDisposable
+    Inherits MainWindowTest
 
     Public Sub New()
-        Server.OpenMainForm()
         ' The tests drive each window's refresh themselves.
         AppConfig.RefreshInterval = 3600000
-        Messages.Clear()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Run(Sub()
-                For Each child As Form In AppConfig.MainForm.MdiChildren
-                    child.Close()
-                Next
-            End Sub)
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         AppConfig.RefreshInterval = 3000
     End Sub
 

@@ -1,20 +1,7 @@
 Imports Npgsql
 
 Public Class ListTests
-    Implements IDisposable
-
-    Public Sub New()
-        Server.OpenMainForm()
-        Messages.Clear()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Run(Sub()
-                For Each child As Form In AppConfig.MainForm.MdiChildren
-                    child.Close()
-                Next
-            End Sub)
-    End Sub
+    Inherits MainWindowTest
 
     <Fact>
     Public Sub RuntimeParametersListSettingsAndCannotRefreshUnlicensed()

@@ -116,3 +116,24 @@ Friend Module Server
         End Using
     End Function
 End Module
+
+''' <summary>
+''' A test of the main window: the login is shared, and each test starts with no message and ends
+''' with its windows closed.
+''' </summary>
+Public MustInherit Class MainWindowTest
+    Implements IDisposable
+
+    Protected Sub New()
+        Server.OpenMainForm()
+        Messages.Clear()
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Run(Sub()
+                For Each child As Form In AppConfig.MainForm.MdiChildren
+                    child.Close()
+                Next
+            End Sub)
+    End Sub
+End Class
