@@ -77,6 +77,27 @@ Public Class GraphTests
         Assert.Empty(Messages)
     End Sub
 
+    ''' <summary>A table dropped from the middle of the legend reads 0, and the tables after it keep their own rows.</summary>
+    <Fact>
+    Public Sub BlocksReadLegendSkipsDroppedTable()
+        Server.Scalar("testdb", "drop table if exists going; drop table if exists staying")
+        Server.Scalar("testdb", "create table going (n int); create table staying (n int); insert into going values (1); insert into staying values (1)")
+        Try
+            Dim view As MonitorFormBase = Server.OpenView("GLogicalBlocksRead", "testdb")
+            Dim staying As DataRow = Legend(view, "object = 'staying'")
+            Dim going As DataRow = Legend(view, "object = 'going'")
+            Tick(view)
+            Server.Scalar("testdb", "drop table going")
+            Server.Scalar("testdb", "select * from staying")
+            TickUntil(view, Function() CDbl(staying("current")) > 0)
+            Assert.Equal(0.0, CDbl(going("current")))
+            Assert.Equal(CLng(Server.Scalar("testdb", "select heap_blks_read + heap_blks_hit from pg_statio_user_tables where relname = 'staying'")), CLng(staying("total")))
+        Finally
+            Server.Scalar("testdb", "drop table if exists going; drop table if exists staying")
+        End Try
+        Assert.Empty(Messages)
+    End Sub
+
     ''' <summary>Server -> database -> table: each double-click on a legend row opens the next level.</summary>
     <Fact>
     Public Sub BlocksReadDrillsDownFromServerToTable()
