@@ -23,6 +23,17 @@ Public Class GraphTests
         Assert.True(condition(), "the legend did not change")
     End Sub
 
+    ''' <summary>Opens a database view, on testdb's connection, of the database named.</summary>
+    Private Shared Function OpenOverTestdb(ByVal category As String, ByVal database As String, ByVal owner As String) As MonitorFormBase
+        Dim request As AppConfig.GraphRequest
+        request.Category = category
+        request.Subject = "DB"
+        request.Description = "testdb"
+        request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = '" & database & "'"))
+        request.Owner = owner
+        Return Server.Open(request)
+    End Function
+
     Private Shared Sub Tick(ByVal view As MonitorFormBase)
         TickUntil(view, Function() True)
     End Sub
@@ -48,12 +59,7 @@ Public Class GraphTests
     ''' <summary>A database nobody has connected to has no fetches: its ratio is taken as 100.</summary>
     <Fact>
     Public Sub CacheHitRatioWithoutFetchesIsHundred()
-        Dim request As AppConfig.GraphRequest
-        request.Category = "GCacheHitRatio"
-        request.Subject = "DB"
-        request.Description = "testdb"
-        request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = 'template0'"))
-        Dim view As MonitorFormBase = Server.Open(request)
+        Dim view As MonitorFormBase = OpenOverTestdb("GCacheHitRatio", "template0", Nothing)
         Tick(view)
         Dim row As DataRow = Legend(view, "oid = 'template0'")
         Assert.Equal(100.0, CDbl(row("avg")))
@@ -117,13 +123,7 @@ Public Class GraphTests
     ''' <summary>From the view by object, an index leads to the relations of its table.</summary>
     <Fact>
     Public Sub BlocksReadByObjectOpensTableOfIndex()
-        Dim request As AppConfig.GraphRequest
-        request.Category = "GLogicalBlocksRead"
-        request.Subject = "DB"
-        request.Description = "testdb"
-        request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = 'testdb'"))
-        request.Owner = "@withoutcatalog=""true"" and @unit=""objectindividual"""
-        Dim view As MonitorFormBase = Server.Open(request)
+        Dim view As MonitorFormBase = OpenOverTestdb("GLogicalBlocksRead", "testdb", "@withoutcatalog=""true"" and @unit=""objectindividual""")
         Dim objects As List(Of String) = Server.Column(view, "ResultTable", "object")
         Dim relations As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("t1_pkey")))
         Dim target As AppConfig.GraphRequest = CType(relations.TargetKey, AppConfig.GraphRequest)

@@ -64,9 +64,7 @@ Public Class LoginTests
             "<?xml version=""1.0""?><aliases>" &
             "<alias name=""prod""><user>alice</user><hostname>db1</hostname><port>6543</port><database>sales</database></alias>" &
             "<alias name=""test""><user>bob</user><hostname>db2</hostname></alias></aliases>")
-        Dim previous As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = folder
-        Try
+        InFolder(folder, Sub()
             Messages.Clear()
             Run(Sub()
                     Dim login As New LoginForm
@@ -92,16 +90,12 @@ Public Class LoginTests
                     login.Dispose()
                 End Sub)
             Assert.Empty(Messages)
-        Finally
-            Environment.CurrentDirectory = previous
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub LoginOpensWithoutAliasFileAndWithDefaults()
-        Dim previous As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = Path.GetTempPath()
-        Try
+        InFolder(Path.GetTempPath(), Sub()
             Messages.Clear()
             Run(Sub()
                     Dim login As New LoginForm
@@ -110,6 +104,15 @@ Public Class LoginTests
                     login.Dispose()
                 End Sub)
             Assert.Empty(Messages)
+        End Sub)
+    End Sub
+
+    ''' <summary>Runs the action with the folder as the working folder, where the login reads svconfig.xml.</summary>
+    Private Shared Sub InFolder(ByVal folder As String, ByVal action As Action)
+        Dim previous As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = folder
+        Try
+            action()
         Finally
             Environment.CurrentDirectory = previous
         End Try
