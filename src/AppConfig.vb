@@ -138,7 +138,6 @@ Friend Module AppConfig
 #Region " 共通処理 "
 
     Friend Sub ShowError(ByVal ex As Exception, ByVal message As String)
-        System.Console.Error.WriteLine(ex.ToString())
         MessageBox.Show(message & ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Hand)
     End Sub
 

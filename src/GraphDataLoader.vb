@@ -74,7 +74,7 @@ Friend MustInherit Class GraphDataLoader
                 ChartTable.Rows.RemoveAt(0)
                 ChartTable.Rows.Add(sample)
             Else
-                If Position > AppConfig.MaxPoints Then
+                If Position > Plot.XAxis1.WorldMax Then
                     ' 右端まで来たら、最後の値を左端に置いて先頭に戻る
                     ChartTable.Rows(0).ItemArray = ChartTable.Rows(Position - 1).ItemArray
                     Position = 1
