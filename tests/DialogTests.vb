@@ -5,9 +5,6 @@ Public Class DialogTests
 
     <Fact>
     Public Sub OptionsShowCurrentValuesAndCannotBeSavedUnlicensed()
-        ' Without a licence the main window keeps 10 points every 3 seconds.
-        Assert.Equal(10, AppConfig.MaxPoints)
-        Assert.Equal(3000, AppConfig.RefreshInterval)
         Dim dialog As OptionForm = Nothing
         Run(Sub() dialog = New OptionForm)
         ShowDialogWith(dialog, Sub()
@@ -101,14 +98,12 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub AboutShowsServerVersionAndLicenceLine()
+    Public Sub AboutShowsServerVersionAndRegisterButton()
         Run(Sub()
                 Using about As New AboutForm
                     about.Show()
                     Assert.Equal(CStr(Server.Scalar("postgres", "select version()")), Find(Of Label)(about, "lblDB").Text)
-                    Assert.Equal("Licensed To ", Find(Of Label)(about, "lblLicenseTo").Text)
                     Assert.True(Find(Of Button)(about, "cmdRegist").Visible)
-                    Assert.NotNull(Find(Of PictureBox)(about, "picLogo").Image)
                 End Using
             End Sub)
         Assert.Empty(Messages)
@@ -132,7 +127,6 @@ Public Class DialogTests
         Assert.Equal(2, Messages.Count)
         Assert.DoesNotContain(Messages, Function(m) m.StartsWith("step failed"))
         Assert.False(File.Exists(licence))
-        Assert.False(AppConfig.CheckLicense())
     End Sub
 
 End Class

@@ -29,7 +29,7 @@ Public Class GraphTests
         request.Category = category
         request.Subject = "DB"
         request.Description = "testdb"
-        request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = '" & database & "'"))
+        request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = @p0", database))
         request.Owner = owner
         Return Server.Open(request)
     End Function

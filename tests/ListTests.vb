@@ -36,7 +36,7 @@ Public Class ListTests
                     grid.CurrentRowIndex = pids.IndexOf(pid.ToString())
                     Assert.Equal("select 'other session'", sqlTab._sqlTextBox.Text)
                     grid.CurrentRowIndex = pids.IndexOf(CStr(AppConfig.SettingsTable("testdb").ProcessID))
-                    Assert.Contains("xact_start" & vbCrLf & " from pg_stat_activity", sqlTab._sqlTextBox.Text)
+                    Assert.Contains($"xact_start{vbCrLf} from pg_stat_activity", sqlTab._sqlTextBox.Text)
                 End Sub)
         End Using
         Assert.Empty(Messages)
@@ -51,7 +51,7 @@ Public Class ListTests
                 End Using
                 Dim view As MonitorFormBase = Server.OpenView("LLock", "testdb")
                 Dim table As DataTable = CType(Field(view, "_resultTable"), DataTable)
-                Dim row As DataRow = table.Select("relname = 't1' and pid = " & other.ProcessID).Single()
+                Dim row As DataRow = table.Rows.Cast(Of DataRow)().Single(Function(r) r("relname").Equals("t1") AndAlso CInt(r("pid")) = other.ProcessID)
                 Assert.Equal("ShareLock", row("mode"))
                 Assert.Equal("True", row("granted"))
                 Assert.Equal("public", row("namespace"))

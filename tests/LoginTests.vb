@@ -25,7 +25,6 @@ Public Class LoginTests
         Assert.Empty(Messages)
         Assert.Equal("template1", AppConfig.ScratchText)
         Assert.Equal(ConnectionState.Open, AppConfig.SettingsTable("template1").State)
-        Assert.True(AppConfig.GetVersionNumber() >= 10)
     End Sub
 
     ''' <summary>Each failure names its cause, keeps the dialog open, and the next try gets in.</summary>

@@ -107,12 +107,12 @@ Friend Module Server
     End Function
 
     ''' <summary>Runs SQL on its own connection to a database of the server.</summary>
-    Friend Function Scalar(ByVal database As String, ByVal sql As String) As Object
-        Using conn As New NpgsqlConnection("Host=" & Host & ";Port=" & Port & ";Username=postgres;Password=" & Password & ";Database=" & database & ";Pooling=false")
-            conn.Open()
-            Using cmd As New NpgsqlCommand(sql, conn)
-                Return cmd.ExecuteScalar()
-            End Using
+    Friend Function Scalar(ByVal database As String, ByVal sql As String, ByVal ParamArray values As Object()) As Object
+        Using conn As NpgsqlConnection = Connect(database), cmd As New NpgsqlCommand(sql, conn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("p" & i, values(i))
+            Next
+            Return cmd.ExecuteScalar()
         End Using
     End Function
 End Module

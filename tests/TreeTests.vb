@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Security.Cryptography
 
 Public Class TreeTests
 
@@ -41,7 +42,16 @@ Public Class TreeTests
         File.Delete(licence)
         Assert.False(AppConfig.CheckLicense())
         Try
-            File.WriteAllBytes(licence, System.Text.Encoding.Unicode.GetBytes("someone" & Environment.NewLine & "0123456789ABCDEF" & Environment.NewLine))
+            ' Written as RegistrationForm writes it, with a code that is not the name's.
+            Dim text As Byte() = System.Text.Encoding.Unicode.GetBytes(String.Join(Environment.NewLine, {"someone", "0123456789ABCDEF0123456789ABCDEF", "", "", "", "", ""}))
+            Using stream As FileStream = File.Create(licence)
+                Dim crypto As New CryptoStream(stream, New TripleDESCryptoServiceProvider().CreateDecryptor(AppConfig.CipherKey, AppConfig.CipherIv), CryptoStreamMode.Write)
+                crypto.Write(text, 0, text.Length)
+                Try
+                    crypto.Close()
+                Catch ex As Exception
+                End Try
+            End Using
             Assert.False(AppConfig.CheckLicense())
             Assert.Equal("", AppConfig.UserName)
         Finally

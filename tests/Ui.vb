@@ -50,11 +50,6 @@ Friend Module Ui
         Return result
     End Function
 
-    ''' <summary>Lets the forms' thread handle what is waiting, such as a timer's tick.</summary>
-    Friend Sub Pump()
-        Run(Sub() Application.DoEvents())
-    End Sub
-
     ''' <summary>A control of the form found by its name, however deep it lies.</summary>
     Friend Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
         Return CType(parent.Controls.Find(name, True)(0), T)
