@@ -84,28 +84,28 @@ Partial Friend Class LoginForm
             If Me.pnlUser.Enabled Then  'ユーザー情報が有効（認証が有効）なら
                 sUser = Me.txtUser.Text.Trim 'TextBoxの左右の空白を無視する
                 If sUser.Length > 0 Then     'ユーザー以外の入力があった場合
-                    AppConfig.BlankText &= "User Id=" & sUser & ";"
+                    AppConfig.BlankText &= ConnectionPair("User Id", sUser)
                 Else
                     sMsg &= ",ユーザー"
                 End If
                 sPswd = txtPassword.Text.Trim
                 If sPswd.Length > 0 Then
-                    AppConfig.BlankText &= "Password=" & sPswd & ";"
+                    AppConfig.BlankText &= ConnectionPair("Password", sPswd)
                 End If
             End If
             sName = Me.txtHostName.Text.Trim
             sPort = Me.txtPort.Text.Trim
             AppConfig.ScratchText = Me.txtDB.Text.Trim
             If sName.Length > 0 Then    'ホスト名以外
-                AppConfig.BlankText &= "Server=" & sName & ";"
+                AppConfig.BlankText &= ConnectionPair("Server", sName)
             Else
                 sMsg &= ",ホスト名"
             End If
             If sPort.Length > 0 Then
-                AppConfig.BlankText &= "Port=" & sPort & ";"
+                AppConfig.BlankText &= ConnectionPair("Port", sPort)
             End If
             If AppConfig.ScratchText.Length > 0 Then
-                sDB = "Database=" & AppConfig.ScratchText & ";"
+                sDB = ConnectionPair("Database", AppConfig.ScratchText)
             End If
             If Me.chkSSL.Checked Then
                 AppConfig.BlankText &= "SSL Mode=Require;"
@@ -139,6 +139,7 @@ Partial Friend Class LoginForm
                     cmCT.ExecuteNonQuery()
                 Catch ne As Npgsql.NpgsqlException
                 End Try
+                cmCT.Dispose()
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Else
                 System.Windows.Forms.MessageBox.Show(sMsg.Substring(1) & "を入力してください。", _
@@ -183,13 +184,9 @@ Partial Friend Class LoginForm
                                                      System.Windows.Forms.MessageBoxButtons.OK, _
                                                      System.Windows.Forms.MessageBoxIcon.Hand)
             Else
-                Dim sNetErr As String = "System.Net.Sockets.SocketException: " & _
-                                        iEx.Message & System.Environment.NewLine & _
-                                        iEx.StackTrace
-                ' The inner exception is treated as a socket error only when its ToString equals
-                ' the SocketException text built above. Any other inner exception shows just its
-                ' message.
-                If iEx.ToString = sNetErr Then
+                ' A SocketException inside is shown as a network error. Any other inner exception
+                ' shows just its message.
+                If TypeOf iEx Is System.Net.Sockets.SocketException Then
                     Dim se As System.Net.Sockets.SocketException
                     se = iEx
                     ' The listed codes are ordinary reachability failures, shown with the short
@@ -316,8 +313,8 @@ Partial Friend Class LoginForm
         Dim xpN As System.Xml.XPath.XPathNodeIterator
 
         xpNV = xpDOC.CreateNavigator()
-        ' The alias name is placed inside a single-quoted XPath literal.
-        xpN = xpNV.Select("/aliases/alias[@name='" & Me.cboAlias.Text & "']") 'aliasの要素を取得
+        ' The alias name is placed inside an XPath string literal.
+        xpN = xpNV.Select("/aliases/alias[@name=" & XPathLiteral(Me.cboAlias.Text) & "]") 'aliasの要素を取得
         Try
             ' Fields are reset first, so any element absent from the alias keeps the
             ' postgres/template1 defaults.
@@ -393,23 +390,26 @@ Partial Friend Class LoginForm
                     xdDOC.LoadXml("<?xml version=""1.0""?><aliases></aliases>")
                 Finally
                     xeAliases = xdDOC.DocumentElement
-                    ' An alias already in the list has its element removed and rewritten. A new
-                    ' name is added to the sorted combo.
-                    If Me.cboAlias.SelectedIndex >= 0 Then
-                        xeAliases.RemoveChild(xeAliases.SelectSingleNode("alias[@name='" & Me.cboAlias.Text & "']"))
-                    Else
-                        Me.cboAlias.Items.Add(Me.cboAlias.Text)
-                    End If
-                    xeAlias = xdDOC.CreateElement("alias")
-                    xeAlias.SetAttribute("name", Me.cboAlias.Text)
-                    Me.setAttrubuteOn(Me.pnlInput, xeKeys, xdDOC, xeAlias)
-                    xeAliases.AppendChild(xeAlias)
-                    xdDOC.Save(LoginForm.MC_CONFIGFILENAME)
+                    ' A file that cannot be read leaves no root: nothing is saved, and its error is shown.
+                    If xeAliases IsNot Nothing Then
+                        ' An alias already in the list has its element removed and rewritten. A new
+                        ' name is added to the sorted combo.
+                        If Me.cboAlias.SelectedIndex >= 0 Then
+                            xeAliases.RemoveChild(xeAliases.SelectSingleNode("alias[@name=" & XPathLiteral(Me.cboAlias.Text) & "]"))
+                        Else
+                            Me.cboAlias.Items.Add(Me.cboAlias.Text)
+                        End If
+                        xeAlias = xdDOC.CreateElement("alias")
+                        xeAlias.SetAttribute("name", Me.cboAlias.Text)
+                        Me.setAttrubuteOn(Me.pnlInput, xeKeys, xdDOC, xeAlias)
+                        xeAliases.AppendChild(xeAlias)
+                        xdDOC.Save(LoginForm.MC_CONFIGFILENAME)
 
-                    System.Windows.Forms.MessageBox.Show("エイリアス[ " & Me.cboAlias.Text & " ]を保存しました。", _
-                                                        "保存", _
-                                                        System.Windows.Forms.MessageBoxButtons.OK, _
-                                                        System.Windows.Forms.MessageBoxIcon.Asterisk)
+                        System.Windows.Forms.MessageBox.Show("エイリアス[ " & Me.cboAlias.Text & " ]を保存しました。", _
+                                                            "保存", _
+                                                            System.Windows.Forms.MessageBoxButtons.OK, _
+                                                            System.Windows.Forms.MessageBoxIcon.Asterisk)
+                    End If
                 End Try
             End If
         Catch ex As Exception
@@ -496,7 +496,7 @@ Partial Friend Class LoginForm
                     xdDOC.Load(LoginForm.MC_CONFIGFILENAME)
                     xeAliases = xdDOC.DocumentElement
                     With xeAliases
-                        .RemoveChild(.SelectSingleNode("alias[@name='" & Me.cboAlias.Text & "']"))
+                        .RemoveChild(.SelectSingleNode("alias[@name=" & XPathLiteral(Me.cboAlias.Text) & "]"))
                     End With
                     ' The file is rewritten before the combo item is removed. If the save throws,
                     ' the list still shows the alias.
@@ -532,6 +532,24 @@ Partial Friend Class LoginForm
         Me.txtUser.Text = "postgres"
         Me.txtDB.Text = "template1"
     End Sub
+
+    ''' <summary>
+    ''' One "key=value;" pair of the connection string, the value quoted when it holds ; = or quotes.
+    ''' </summary>
+    Private Shared Function ConnectionPair(ByVal key As String, ByVal value As String) As String
+        Dim sb As New System.Text.StringBuilder
+        System.Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, key, value)
+        Return sb.ToString & ";"
+    End Function
+
+    ''' <summary>
+    ''' The text as an XPath string literal. Text holding both quote marks is joined with concat().
+    ''' </summary>
+    Private Shared Function XPathLiteral(ByVal text As String) As String
+        If Not text.Contains("'") Then Return "'" & text & "'"
+        If Not text.Contains("""") Then Return """" & text & """"
+        Return "concat('" & text.Replace("'", "',""'"",'") & "')"
+    End Function
 
     Friend Sub SelectAliasByText(ByVal cbo As System.Windows.Forms.ComboBox)
         ' With no exact match this is -1 and the selection is cleared. A match raises

@@ -25,6 +25,9 @@ Public Class LoginTests
         Assert.Empty(Messages)
         Assert.Equal("template1", AppConfig.ScratchText)
         Assert.Equal(ConnectionState.Open, AppConfig.SettingsTable("template1").State)
+        ' A user name and password may hold ; and =.
+        Assert.True(Server.LogIn("al;ice=1", "pass;word=1"), String.Join(" / ", Messages))
+        Assert.Equal("al;ice=1", AppConfig.SettingsTable("template1").UserName)
     End Sub
 
     ''' <summary>Each failure names its cause, keeps the dialog open, and the next try gets in.</summary>
@@ -62,7 +65,7 @@ Public Class LoginTests
         File.WriteAllText(Path.Combine(folder, "svconfig.xml"),
             "<?xml version=""1.0""?><aliases>" &
             "<alias name=""prod""><user>alice</user><hostname>db1</hostname><port>6543</port><database>sales</database></alias>" &
-            "<alias name=""test""><user>bob</user><hostname>db2</hostname></alias></aliases>")
+            "<alias name=""bob's""><user>bob</user><hostname>db2</hostname></alias></aliases>")
         InFolder(folder, Sub()
             Messages.Clear()
             Run(Sub()
@@ -80,7 +83,7 @@ Public Class LoginTests
                     Assert.Equal("sales", Find(Of TextBox)(login, "txtDB").Text)
 
                     ' Typed and confirmed with Enter: an alias without a database keeps template1.
-                    cbo.Text = "test"
+                    cbo.Text = "bob's"
                     GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(cbo, {New KeyEventArgs(Keys.Enter)})
                     Assert.Equal("bob", Find(Of TextBox)(login, "txtUser").Text)
                     Assert.Equal("db2", Find(Of TextBox)(login, "txtHostName").Text)

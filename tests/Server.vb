@@ -22,14 +22,14 @@ Friend Module Server
         Find(Of Button)(login, "cmdLogin").PerformClick()
     End Sub
 
-    ''' <summary>Logs in afresh through the login dialog; True when it closed with OK.</summary>
-    Friend Function LogIn() As Boolean
+    ''' <summary>Logs in afresh through the login dialog, as postgres unless told; True when it closed with OK.</summary>
+    Friend Function LogIn(Optional ByVal user As String = "postgres", Optional ByVal password As String = Nothing) As Boolean
         AppConfig.SettingsTable.Clear()
         AppConfig.BlankText = ""
         Messages.Clear()
         Dim dialog As LoginForm = Nothing
         Run(Sub() dialog = New LoginForm)
-        Return ShowDialogWith(dialog, Sub() Fill(dialog, Host, Port, "postgres", Password), Sub() ClickLogin(dialog)) = DialogResult.OK
+        Return ShowDialogWith(dialog, Sub() Fill(dialog, Host, Port, user, If(password, Server.Password)), Sub() ClickLogin(dialog)) = DialogResult.OK
     End Function
 
     ''' <summary>
