@@ -92,9 +92,9 @@ Friend Class MainForm
 
 		Dim pselected As MonitorNode
 		Try
-			pselected = CType(Me.selected_node.Parent, MonitorNode)
 			Me.menuViewTable.Visible = False
 			Me.mnuViewByObject.Visible = False
+			pselected = CType(Me.selected_node.Parent, MonitorNode)
 
 			Select Case Me.selected_node.QueryKey
 				Case "GPhysicalBlocksRead", "GLogicalBlocksRead"
@@ -245,7 +245,7 @@ Friend Class MainForm
 			fname = Me.Font.Name
 			fsize = CType(Me.Font.SizeInPoints, Int32)
 			If AppConfig.CheckLicense() Then
-				xpdmain = New XPathDocument(AppConfig.OptionFileName)
+				xpdmain = New XPathDocument(Path.Combine(AppConfig.AppDirectory, AppConfig.OptionFileName))
 				xpnver = xpdmain.CreateNavigator()
 				xpresult = xpnver.Select("/options/GraphInterval")
 				If xpresult.Count > 0 Then
@@ -310,9 +310,15 @@ Friend Class MainForm
 			Dim TNode As MonitorNode = CType(selected.Parent, MonitorNode)
 			Dim setting As AppConfig.GraphRequest
 			setting.Category = selected.QueryKey
-			setting.Subject = TNode.QueryKey
-			setting.Description = TNode.Text
-            setting.RecordId = TNode.NodeId
+			Try
+				setting.Subject = TNode.QueryKey
+				setting.Description = TNode.Text
+				setting.RecordId = TNode.NodeId
+			Catch exceptObj As NullReferenceException
+				setting.Subject = ""
+				setting.Description = ""
+				setting.RecordId = -1
+			End Try
             OpenReport(setting)
 
         End If

@@ -36,6 +36,37 @@ Public Class TreeTests
         Assert.Empty(Messages)
     End Sub
 
+    ''' <summary>The context menu opens a database's block reads by object, and offers nothing over empty space.</summary>
+    <Fact>
+    Public Sub ContextMenuOpensBlockReadsByObjectOnlyOnItsNode()
+        Dim main As MainForm = Server.OpenMainForm()
+        Messages.Clear()
+        Dim tree As TreeView = Nothing
+        Dim byObject As MenuItem = CType(Field(main, "mnuViewByObject"), MenuItem)
+        ' A right button press where the user points, then the menu's popup.
+        Dim rightClick As Action(Of Integer) = Sub(y)
+                                                   GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tree, {New MouseEventArgs(MouseButtons.Right, 1, 100, y, 0)})
+                                                   GetType(ContextMenu).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tree.ContextMenu, {EventArgs.Empty})
+                                               End Sub
+        Dim node As TreeNode = Nothing
+        Run(Sub()
+                tree = Find(Of TreeView)(main, "tvMain")
+                Dim database As DatabaseNode = tree.Nodes(0).Nodes.OfType(Of DatabaseNode)().First(Function(n) n.Text = "testdb")
+                database.Expand()
+                node = database.Nodes.Cast(Of MonitorNode)().First(Function(n) n.QueryKey = "GLogicalBlocksRead")
+                rightClick(node.Bounds.Top + 2)
+                Assert.True(byObject.Visible)
+            End Sub)
+        Dim view As MonitorFormBase = Server.Opened(Sub() byObject.PerformClick())
+        Assert.Contains("objectindividual", CType(view.TargetKey, AppConfig.GraphRequest).Owner)
+        Run(Sub()
+                view.Close()
+                rightClick(tree.ClientSize.Height - 2)
+                Assert.False(byObject.Visible)
+            End Sub)
+        Assert.Empty(Messages)
+    End Sub
+
     <Fact>
     Public Sub LicenceCheckFailsWithoutValidLicenceFile()
         Dim licence As String = AppConfig.AppDirectory & System.Text.Encoding.Unicode.GetString(AppConfig.DataFileNameBytes) & AppConfig.ProviderCode
