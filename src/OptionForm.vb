@@ -56,7 +56,7 @@ Partial Friend Class OptionForm
 
     'オプション設定ファイル名
     '　ファイルの作成先はアプリケーションフォルダ
-    Private optionFileName As String = "option.xml"
+    Private optionFileName As String = Path.Combine(AppConfig.AppDirectory, AppConfig.OptionFileName)
 
     'DBアクセスデフォルト値
     Private defaultUser As String = "postgres"
@@ -96,7 +96,7 @@ Partial Friend Class OptionForm
             'グラフのX軸スケールの取得（整数値保障）
             Try
                 ' A conversion failure here, or any exception thrown while saving below, lands in
-                ' the inner Catch and is reported as an X-axis scale error.
+                ' the inner Catch. Only a conversion failure is reported as an X-axis scale error.
                 value = Convert.ToInt32(Me.goGraph.MaxRows)
                 If (value <= 0) Then
                     MessageBox.Show("グラフのX軸スケールには0より大きい値を入力してください。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -127,10 +127,13 @@ Partial Friend Class OptionForm
                     doc.LoadXml("<?xml version=""1.0""?><options></options>")
                     root = doc.DocumentElement
                 Catch ex As Exception
+                    ' An unreadable file is reported, then written afresh like a missing one.
                     AppConfig.ShowError(ex, "")
+                    doc.LoadXml("<?xml version=""1.0""?><options></options>")
+                    root = doc.DocumentElement
                 Finally
-                    ' Runs both after a successful load and after the missing-file case, appending
-                    ' the elements to whichever root was obtained.
+                    ' Runs after a successful load and after either failure, appending the
+                    ' elements to whichever root was obtained.
                     Dim element As System.Xml.XmlElement
                     'グラフの更新間隔を追加
                     element = doc.CreateElement("GraphInterval")
@@ -168,7 +171,9 @@ Partial Friend Class OptionForm
 
             Catch ex As Exception
                 AppConfig.ShowError(ex, "")
-                MessageBox.Show("グラフのX軸スケールには整数値を入力してください。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If TypeOf ex Is FormatException Or TypeOf ex Is OverflowException Then
+                    MessageBox.Show("グラフのX軸スケールには整数値を入力してください。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End If
                 MyClass.hasError = True
                 Return
             End Try

@@ -22,7 +22,7 @@ Partial Class OptionsPanel
             Return System.Convert.ToInt32(Me.track_bar_interval.Text.Trim) * 1000
         End Get
         Set(ByVal Value As Integer)
-            Me.track_bar_interval.Text = System.Convert.ToString(Value / 1000)
+            Me.track_bar_interval.Text = System.Convert.ToString(Value \ 1000)
         End Set
     End Property
     ''' <summary>
