@@ -240,6 +240,10 @@ Friend Class BlockReadForm
             If Me.Target.Subject = "DB" AndAlso AppConfig.GetVersionNumber() >= 7.3 Then
                 p_rowPrevData.Item("namespace") = l_oReader.Item("namespace")
             End If
+            If Me.Target.Subject = "DB" AndAlso (Me.Target.Owner.IndexOf("@unit=""tablerelations""") >= 0 _
+                Or Me.Target.Owner.IndexOf("@unit=""objectindividual""") >= 0) Then
+                p_rowPrevData.Item("otype") = l_oReader.Item("relkind")
+            End If
             p_rowPrevData.Item("object") = l_oReader.Item("oname")
             ' On first sighting there is no earlier total, so the raw cumulative value goes
             ' into current, total and max.

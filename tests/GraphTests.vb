@@ -120,7 +120,7 @@ Public Class GraphTests
         Assert.Empty(Messages)
     End Sub
 
-    ''' <summary>From the view by object, an index leads to the relations of its table.</summary>
+    ''' <summary>From the view by object, an index leads to the relations of its table, as does a table made after the first read.</summary>
     <Fact>
     Public Sub BlocksReadByObjectOpensTableOfIndex()
         Dim view As MonitorFormBase = OpenOverTestdb("GLogicalBlocksRead", "testdb", "@withoutcatalog=""true"" and @unit=""objectindividual""")
@@ -129,6 +129,16 @@ Public Class GraphTests
         Dim target As AppConfig.GraphRequest = CType(relations.TargetKey, AppConfig.GraphRequest)
         Assert.Equal(CLng(Server.Scalar("testdb", "select 't1'::regclass::oid::bigint")), target.MaxRows)
         Assert.Equal(4, CType(Field(relations, "ResultTable"), DataTable).Rows.Count)
+        ' A table made after the first read opens the same way.
+        Server.Scalar("testdb", "drop table if exists appearing; create table appearing (n int)")
+        Try
+            TickUntil(view, Function() Server.Column(view, "ResultTable", "object").Contains("appearing"))
+            objects = Server.Column(view, "ResultTable", "object")
+            relations = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("appearing")))
+            Assert.Equal(CLng(Server.Scalar("testdb", "select 'appearing'::regclass::oid::bigint")), CType(relations.TargetKey, AppConfig.GraphRequest).MaxRows)
+        Finally
+            Server.Scalar("testdb", "drop table if exists appearing")
+        End Try
         Assert.Empty(Messages)
     End Sub
 
