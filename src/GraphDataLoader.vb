@@ -46,6 +46,7 @@ Friend MustInherit Class GraphDataLoader
             End If
         Catch ex As Exception
             _refreshTimer.Enabled = False
+            If Reader IsNot Nothing Then Reader.Close()
             AppConfig.ShowError(ex, "")
         End Try
     End Sub
@@ -96,6 +97,7 @@ Friend MustInherit Class GraphDataLoader
             Plot.Refresh()
         Catch ex As Exception
             _refreshTimer.Enabled = False
+            If Reader IsNot Nothing Then Reader.Close()
             AppConfig.ShowError(ex, "")
         End Try
     End Sub

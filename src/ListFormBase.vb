@@ -132,12 +132,15 @@ MustInherit Class ListFormBase
 
 	Private Sub FillRows()
 		With Me.Reader
-			While .Read
-				' List forms read each column straight from Reader and ignore ind and key.
-				Me.AddSeriesRow(0, "")
-			End While
-			.Close()
-			Me.Reader = Nothing
+			Try
+				While .Read
+					' List forms read each column straight from Reader and ignore ind and key.
+					Me.AddSeriesRow(0, "")
+				End While
+			Finally
+				.Close()
+				Me.Reader = Nothing
+			End Try
 		End With
 	End Sub
 

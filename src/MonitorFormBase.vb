@@ -240,6 +240,7 @@ Friend MustInherit Class MonitorFormBase
                 End If
             Next
         End With
+        gra.Dispose()
 
         Return sizemax + size
 

@@ -126,6 +126,8 @@ Friend MustInherit Class PollingPlotForm
             ' The timer is stopped so a failing query does not raise the error again on every
             ' tick.
             _refreshTimer.Enabled = False
+            ' A reader left open would keep the shared connection busy.
+            If Not Reader Is Nothing Then Reader.Close()
 
             AppConfig.ShowError(aException, "")
         End Try
@@ -204,6 +206,8 @@ Friend MustInherit Class PollingPlotForm
 
         Catch aException
             _refreshTimer.Enabled = False
+            ' A reader left open would keep the shared connection busy.
+            If Not Reader Is Nothing Then Reader.Close()
 
             AppConfig.ShowError(aException, "")
         End Try

@@ -72,7 +72,7 @@ Class SessionActivityForm
 					'8.2未満はwaitingを取らない
 					If AppConfig.GetVersionNumber() >= 8.2 Then
 						.Add("waiting")
-						If AppConfig.GetVersionNumber() >= 8.2 Then
+						If AppConfig.GetVersionNumber() >= 8.3 Then
 							.Add("xact_start")
 							.Item("xact_start").DataType = Type.GetType("System.DateTime")
 						End If
@@ -179,12 +179,14 @@ Class SessionActivityForm
 		 (ColumnStyleQuery.Width * 2), _
 		 (Me._grid.ClientSize.Width _
 		   - intCol1Width _
+		   - intCol7Width _
 		   - ColumnStyleProcPid.Width _
 		   - ColumnStyleUser.Width _
 		   - intCol9Width _
 		   - intCol8Width _
 		   - intCol0Width) - 16 _
 		 )
+		g.Dispose()
 	End Sub
 
 	Friend Overrides Sub AddSeriesRow(ByVal ind As Integer, ByVal key As String)

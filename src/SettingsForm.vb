@@ -55,6 +55,7 @@ Class SettingsForm
 			ColumnStyleDesc.HeaderText = "説明"
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleDesc)
 		End If
+		g.Dispose()
 	End Sub
 
 	Friend Overrides Sub AddSeriesRow(ByVal ind As Integer, ByVal key As String)

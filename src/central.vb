@@ -246,6 +246,7 @@ Class LockMonitorForm
                                                    granted_column_style.Width - _
                                                    mode_column_width - _
                                                    16)
+        gr.Dispose()
 
     End Sub
 
@@ -367,6 +368,7 @@ Class BufferCacheForm
         column_style_dirty.NullText = ""
         column_style_dirty.Width = Convert.ToInt32(Math.Ceiling(grid_graphics.MeasureString(column_style_dirty.HeaderText, Me._grid.Font).Width) + 16)
         Me._gridTableStyle.GridColumnStyles.Add(column_style_dirty)
+        grid_graphics.Dispose()
 
     End Sub
 

@@ -100,6 +100,7 @@ Friend Class ColorIndicatorColumn
         Dim gra As Graphics = DataGridEvent.CreateGraphics()
         ' The width fits the dash and one space in the grid font.
         Me.Width = Convert.ToInt32(Math.Ceiling(gra.MeasureString("－ ", DataGridEvent.Font).Width))
+        gra.Dispose()
     End Sub
 
     Protected Overrides Sub Paint(ByVal g As System.Drawing.Graphics, _
@@ -115,6 +116,7 @@ Friend Class ColorIndicatorColumn
         ' A dash in the series colour is drawn in place of the stored index.
         TextBox.Text = "－"
         PaintText(g, bounds, "－", backBrush, foreBrush, alignToRight)
+        foreBrush.Dispose()
     End Sub
 
 End Class
