@@ -20,8 +20,8 @@ Partial Class AboutForm
 
             Dim cmd As NpgsqlCommand
             Dim cnn As NpgsqlConnection
-            ' The version query runs on the connection stored in SettingsTable under ScratchText.
-            cnn = AppConfig.SettingsTable.Item(AppConfig.ScratchText)
+            ' The version query runs on the connection stored in Connections under LoginDatabase.
+            cnn = AppConfig.Connections.Item(AppConfig.LoginDatabase)
 
             Dim SQLCommand As String = "select version();"
 

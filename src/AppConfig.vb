@@ -22,11 +22,11 @@ Friend Module AppConfig
 #Region " 接続 "
 
     ''' <summary>データベース名ごとの接続。ログインした接続はログインしたデータベース名で入る。</summary>
-    Friend SettingsTable As New Dictionary(Of String, NpgsqlConnection)
+    Friend Connections As New Dictionary(Of String, NpgsqlConnection)
     ''' <summary>データベース名を除いた接続文字列。ログイン画面が組み立てる。</summary>
-    Friend BlankText As String = ""
+    Friend BaseConnectionString As String = ""
     ''' <summary>ログインしたデータベース名</summary>
-    Friend ScratchText As String = ""
+    Friend LoginDatabase As String = ""
     ''' <summary>サーバーのバージョン文字列</summary>
     Friend VersionText As String = ""
     Friend Const ProviderLabel As String = "PostgreSQL"
@@ -108,7 +108,7 @@ Friend Module AppConfig
     Friend Const Index12 As Integer = 12
 
     ''' <summary>SQL定義のリソース名</summary>
-    Friend Const WorkFileName As String = "sqls.xml"
+    Friend Const SqlFileName As String = "sqls.xml"
     ''' <summary>オプションダイアログが書くファイル</summary>
     Friend Const OptionFileName As String = "option.xml"
 

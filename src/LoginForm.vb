@@ -61,11 +61,11 @@ Partial Friend Class LoginForm
                                  Handles MyBase.Closing
         ' Keeps the dialog open after a failed login or a validation message. cmdLogin_Click
         ' closes the dialog after every try, with OK only when the login succeeded. Resetting
-        ' BlankText matters because cmdLogin_Click only appends to it. Clearing fChanged lets
+        ' BaseConnectionString matters because cmdLogin_Click only appends to it. Clearing fChanged lets
         ' the next close, such as Cancel, go through.
         e.Cancel = Me.fChanged
         If Me.fChanged Then
-            AppConfig.BlankText = ""
+            AppConfig.BaseConnectionString = ""
             Me.fChanged = False
         End If
     End Sub
@@ -84,49 +84,49 @@ Partial Friend Class LoginForm
             If Me.pnlUser.Enabled Then  'ユーザー情報が有効（認証が有効）なら
                 sUser = Me.txtUser.Text.Trim 'TextBoxの左右の空白を無視する
                 If sUser.Length > 0 Then     'ユーザー以外の入力があった場合
-                    AppConfig.BlankText &= ConnectionPair("User Id", sUser)
+                    AppConfig.BaseConnectionString &= ConnectionPair("User Id", sUser)
                 Else
                     sMsg &= ",ユーザー"
                 End If
                 sPswd = txtPassword.Text.Trim
                 If sPswd.Length > 0 Then
-                    AppConfig.BlankText &= ConnectionPair("Password", sPswd)
+                    AppConfig.BaseConnectionString &= ConnectionPair("Password", sPswd)
                 End If
             End If
             sName = Me.txtHostName.Text.Trim
             sPort = Me.txtPort.Text.Trim
-            AppConfig.ScratchText = Me.txtDB.Text.Trim
+            AppConfig.LoginDatabase = Me.txtDB.Text.Trim
             If sName.Length > 0 Then    'ホスト名以外
-                AppConfig.BlankText &= ConnectionPair("Server", sName)
+                AppConfig.BaseConnectionString &= ConnectionPair("Server", sName)
             Else
                 sMsg &= ",ホスト名"
             End If
             If sPort.Length > 0 Then
-                AppConfig.BlankText &= ConnectionPair("Port", sPort)
+                AppConfig.BaseConnectionString &= ConnectionPair("Port", sPort)
             End If
-            If AppConfig.ScratchText.Length > 0 Then
-                sDB = ConnectionPair("Database", AppConfig.ScratchText)
+            If AppConfig.LoginDatabase.Length > 0 Then
+                sDB = ConnectionPair("Database", AppConfig.LoginDatabase)
             End If
             If Me.chkSSL.Checked Then
-                AppConfig.BlankText &= "SSL Mode=Require;"
+                AppConfig.BaseConnectionString &= "SSL Mode=Require;"
             End If
             ' Always appended, so every Open makes a new physical connection rather than taking
             ' one from the Npgsql pool.
-            AppConfig.BlankText &= "Pooling=False;"
+            AppConfig.BaseConnectionString &= "Pooling=False;"
             ' sMsg collects a leading comma per missing field. With user and host both empty it is
             ' ",ユーザー,ホスト名", and Substring(1) drops the first comma for the message. The password
             ' is optional and is never listed.
             If sMsg.Length = 0 Then
                 Dim col As New System.Data.DataColumn
-                col.ColumnName = AppConfig.ScratchText
-                ' The connection string is BlankText followed by the database part, for example
+                col.ColumnName = AppConfig.LoginDatabase
+                ' The connection string is BaseConnectionString followed by the database part, for example
                 ' "User Id=postgres;Password=x;Server=db1;Port=5432;SSL Mode=Require;Pooling=False;Database=template1;".
                 ' An empty database field adds nothing.
-                cn.ConnectionString = AppConfig.BlankText & sDB
+                cn.ConnectionString = AppConfig.BaseConnectionString & sDB
                 cn.Open()                       '接続
                 ' Reached only after Open succeeded. The key is the trimmed database text, which
                 ' is empty when no database was given.
-                AppConfig.SettingsTable.Add(AppConfig.ScratchText, cn)   '接続オブジェクトをリストに登録
+                AppConfig.Connections.Add(AppConfig.LoginDatabase, cn)   '接続オブジェクトをリストに登録
                 Dim cmCT As New Npgsql.NpgsqlCommand
                 AppConfig.VersionText = cn.ServerVersion.ToString 'PGSQL Versionの取得
                 cmCT.Connection = cn

@@ -37,11 +37,11 @@ Friend Class MainForm
 
     ''' <summary>
     ''' The server node with the cluster views under it, then one DatabaseNode per database that
-    ''' accepts connections. Each database's connection is put in SettingsTable before its node
+    ''' accepts connections. Each database's connection is put in Connections before its node
     ''' is made, since DatabaseNode looks it up there.
     ''' </summary>
     Private Sub InitializeTree()
-        Dim login As Npgsql.NpgsqlConnection = AppConfig.SettingsTable(AppConfig.ScratchText)
+        Dim login As Npgsql.NpgsqlConnection = AppConfig.Connections(AppConfig.LoginDatabase)
         Dim server As New MonitorNode(login.Host & ":" & login.Port, 0)
         server.QueryKey = "DBCLUSTER"
         server.Nodes.Add(New CacheHitRatioNode())
@@ -61,10 +61,10 @@ Friend Class MainForm
             End Using
         End Using
         For Each db As KeyValuePair(Of String, Long) In databases
-            If Not AppConfig.SettingsTable.ContainsKey(db.Key) Then
-                Dim builder As New Npgsql.NpgsqlConnectionStringBuilder(AppConfig.BlankText)
+            If Not AppConfig.Connections.ContainsKey(db.Key) Then
+                Dim builder As New Npgsql.NpgsqlConnectionStringBuilder(AppConfig.BaseConnectionString)
                 builder.Database = db.Key
-                AppConfig.SettingsTable.Add(db.Key, New Npgsql.NpgsqlConnection(builder.ConnectionString))
+                AppConfig.Connections.Add(db.Key, New Npgsql.NpgsqlConnection(builder.ConnectionString))
             End If
             server.Nodes.Add(New DatabaseNode(db.Key, db.Value))
         Next

@@ -93,20 +93,20 @@ Friend MustInherit Class MonitorFormBase
         Dim aKey As String = itemPath & "connect"
 
         ' The item's "connect" node picks the shared connection. DBCLUSTER looks it up by
-        ' ScratchText and DB by the target's Description. Any other value keeps whatever
+        ' LoginDatabase and DB by the target's Description. Any other value keeps whatever
         ' Connection already holds.
         ConnectionKind = SelectXmlValue(aKey)
         Select Case ConnectionKind
             Case "DBCLUSTER"
-                Connection = CType(AppConfig.SettingsTable(AppConfig.ScratchText), NpgsqlConnection)
+                Connection = AppConfig.Connections(AppConfig.LoginDatabase)
             Case "DB"
-                Connection = CType(AppConfig.SettingsTable(Target.Description), NpgsqlConnection)
+                Connection = AppConfig.Connections(Target.Description)
             Case Else
         End Select
 
         '起動中？
         If Connection.State <> ConnectionState.Open Then
-            ' Connections in SettingsTable are shared between windows and opened on first use.
+            ' The connections in AppConfig.Connections are shared between windows and opened on first use.
             Connection.Open()
         End If
 
@@ -141,9 +141,9 @@ Friend MustInherit Class MonitorFormBase
         ConnectionKind = SelectXmlValue(aKey)
         Select Case ConnectionKind
             Case "DBCLUSTER"
-                Connection = CType(AppConfig.SettingsTable(AppConfig.ScratchText), NpgsqlConnection)
+                Connection = AppConfig.Connections(AppConfig.LoginDatabase)
             Case "DB"
-                Connection = CType(AppConfig.SettingsTable(Target.Description), NpgsqlConnection)
+                Connection = AppConfig.Connections(Target.Description)
             Case Else
         End Select
 
@@ -174,7 +174,7 @@ Friend MustInherit Class MonitorFormBase
         Dim aResult As String
         Dim nav As XPath.XPathNavigator
         ' The embedded XML resource is parsed again on every lookup.
-        Dim Doc As New XPath.XPathDocument(Assembly.GetExecutingAssembly.GetManifestResourceStream(AppConfig.WorkFileName))
+        Dim Doc As New XPath.XPathDocument(Assembly.GetExecutingAssembly.GetManifestResourceStream(AppConfig.SqlFileName))
         nav = Doc.CreateNavigator()
         Dim iter As XPath.XPathNodeIterator = nav.Select(key)
         ' Only the first matching node is used; later matches are ignored.

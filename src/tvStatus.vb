@@ -57,7 +57,7 @@ Friend Class MonitorNode
     End Sub
 
     ''' <summary>
-    ''' DatabaseNode also uses nodeText as the key into AppConfig.SettingsTable, so it must match an
+    ''' DatabaseNode also uses nodeText as the key into AppConfig.Connections, so it must match an
     ''' entry there.
     ''' </summary>
     Friend Sub New(ByVal nodeText As String, ByVal id As Long)
@@ -86,7 +86,7 @@ Friend Class DatabaseNode
         'V8.1なら、拡張モジュールの存在を確認
         If (AppConfig.GetVersionNumber() >= 8.1) Then
             Dim conn As NpgSql.NpgSqlConnection
-            conn = AppConfig.SettingsTable(nodeText)
+            conn = AppConfig.Connections(nodeText)
 
             ' Opens the connection only if it is not already open. An exception from Open
             ' propagates out of the constructor.

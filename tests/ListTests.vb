@@ -35,7 +35,7 @@ Public Class ListTests
                     Dim sqlTab As SqlTextTabPage = CType(Field(view, "tpSQL"), SqlTextTabPage)
                     grid.CurrentRowIndex = pids.IndexOf(pid.ToString())
                     Assert.Equal("select 'other session'", sqlTab._sqlTextBox.Text)
-                    grid.CurrentRowIndex = pids.IndexOf(CStr(AppConfig.SettingsTable("testdb").ProcessID))
+                    grid.CurrentRowIndex = pids.IndexOf(CStr(AppConfig.Connections("testdb").ProcessID))
                     Assert.Contains($"xact_start{vbCrLf} from pg_stat_activity", sqlTab._sqlTextBox.Text)
                 End Sub)
         End Using

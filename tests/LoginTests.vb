@@ -6,28 +6,28 @@ Imports System.IO
 Public Class LoginTests
     Implements IDisposable
 
-    Private ReadOnly sessions As New Dictionary(Of String, Npgsql.NpgsqlConnection)(AppConfig.SettingsTable)
-    Private ReadOnly blank As String = AppConfig.BlankText
-    Private ReadOnly database As String = AppConfig.ScratchText
+    Private ReadOnly sessions As New Dictionary(Of String, Npgsql.NpgsqlConnection)(AppConfig.Connections)
+    Private ReadOnly blank As String = AppConfig.BaseConnectionString
+    Private ReadOnly database As String = AppConfig.LoginDatabase
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        AppConfig.SettingsTable.Clear()
+        AppConfig.Connections.Clear()
         For Each pair As KeyValuePair(Of String, Npgsql.NpgsqlConnection) In sessions
-            AppConfig.SettingsTable.Add(pair.Key, pair.Value)
+            AppConfig.Connections.Add(pair.Key, pair.Value)
         Next
-        AppConfig.BlankText = blank
-        AppConfig.ScratchText = database
+        AppConfig.BaseConnectionString = blank
+        AppConfig.LoginDatabase = database
     End Sub
 
     <Fact>
     Public Sub LoginOpensConnectionForTheLoginDatabase()
         Assert.True(Server.LogIn(), String.Join(" / ", Messages))
         Assert.Empty(Messages)
-        Assert.Equal("template1", AppConfig.ScratchText)
-        Assert.Equal(ConnectionState.Open, AppConfig.SettingsTable("template1").State)
+        Assert.Equal("template1", AppConfig.LoginDatabase)
+        Assert.Equal(ConnectionState.Open, AppConfig.Connections("template1").State)
         ' A user name and password may hold ; and =.
         Assert.True(Server.LogIn("al;ice=1", "pass;word=1"), String.Join(" / ", Messages))
-        Assert.Equal("al;ice=1", AppConfig.SettingsTable("template1").UserName)
+        Assert.Equal("al;ice=1", AppConfig.Connections("template1").UserName)
     End Sub
 
     ''' <summary>Each failure names its cause, keeps the dialog open, and the next try gets in.</summary>
@@ -42,8 +42,8 @@ Public Class LoginTests
         If port = "port" Then port = Server.Port
         If password = "pw" Then password = Server.Password
         If user = "" Then host = ""
-        AppConfig.SettingsTable.Clear()
-        AppConfig.BlankText = ""
+        AppConfig.Connections.Clear()
+        AppConfig.BaseConnectionString = ""
         Messages.Clear()
         Dim login As LoginForm = Nothing
         Run(Sub() login = New LoginForm)

@@ -24,8 +24,8 @@ Friend Module Server
 
     ''' <summary>Logs in afresh through the login dialog, as postgres unless told; True when it closed with OK.</summary>
     Friend Function LogIn(Optional ByVal user As String = "postgres", Optional ByVal password As String = Nothing) As Boolean
-        AppConfig.SettingsTable.Clear()
-        AppConfig.BlankText = ""
+        AppConfig.Connections.Clear()
+        AppConfig.BaseConnectionString = ""
         Messages.Clear()
         Dim dialog As LoginForm = Nothing
         Run(Sub() dialog = New LoginForm)

@@ -30,8 +30,8 @@ Public Class TreeTests
                 Assert.Equal(common.Concat({"LBufferCache"}).ToArray(), Keys(databases("testdb").Nodes))
                 Assert.Equal(common, Keys(databases("otherdb").Nodes))
                 ' Each database has its connection; the login one stays open for the about dialog.
-                Assert.Contains("otherdb", AppConfig.SettingsTable.Keys)
-                Assert.Equal(ConnectionState.Open, AppConfig.SettingsTable("template1").State)
+                Assert.Contains("otherdb", AppConfig.Connections.Keys)
+                Assert.Equal(ConnectionState.Open, AppConfig.Connections("template1").State)
             End Sub)
         Assert.Empty(Messages)
     End Sub
