@@ -93,19 +93,19 @@ Friend Module AppConfig
     Friend MainForm As MainForm
     ''' <summary>名前で引くアイコン(icon, settings, lock など)</summary>
     Friend ReadOnly Resources As New System.Resources.ResourceManager("App.Login.AppIcons", GetType(AppConfig).Assembly)
-    ''' <summary>ツリーとツールバーのイメージ。Index2 から Index12 がその位置。</summary>
+    ''' <summary>ツリーとツールバーのイメージ。DatabaseImage から BufferCacheImage(最後)がその位置。</summary>
     Friend ReadOnly IconList As ImageList = CreateIconList()
-    Friend Const Index2 As Integer = 2
-    Friend Const Index3 As Integer = 3
-    Friend Const Index4 As Integer = 4
-    Friend Const Index5 As Integer = 5
-    Friend Const Index6 As Integer = 6
-    Friend Const Index7 As Integer = 7
-    Friend Const Index8 As Integer = 8
-    Friend Const Index9 As Integer = 9
-    Friend Const Index10 As Integer = 10
-    Friend Const Index11 As Integer = 11
-    Friend Const Index12 As Integer = 12
+    Friend Const DatabaseImage As Integer = 2
+    Friend Const CacheHitRatioImage As Integer = 3
+    Friend Const BackendsImage As Integer = 4
+    Friend Const PhysicalBlocksReadImage As Integer = 5
+    Friend Const SessionActivityImage As Integer = 6
+    Friend Const RefreshImage As Integer = 7
+    Friend Const LockImage As Integer = 8
+    Friend Const LogicalBlocksReadImage As Integer = 9
+    Friend Const SettingsImage As Integer = 10
+    Friend Const BgWriterImage As Integer = 11
+    Friend Const BufferCacheImage As Integer = 12
 
     ''' <summary>SQL定義のリソース名</summary>
     Friend Const SqlFileName As String = "sqls.xml"
@@ -127,7 +127,7 @@ Friend Module AppConfig
 
     Private Function CreateIconList() As ImageList
         Dim list As New ImageList
-        For i As Integer = 0 To Index12
+        For i As Integer = 0 To BufferCacheImage
             list.Images.Add(New Bitmap(16, 16))
         Next
         Return list

@@ -19,7 +19,7 @@ MustInherit Class ListFormBase
 			Me._grid.Font = AppConfig.GridFont
 			Me._grid.HeaderFont = AppConfig.GridFont
 			Me.tbForm.ImageList = AppConfig.IconList
-			Me.tbRefresh.ImageIndex = AppConfig.Index7
+			Me.tbRefresh.ImageIndex = AppConfig.RefreshImage
 			Me.Target = sett
 
 			Me.MdiParent = AppConfig.MainForm

@@ -117,10 +117,10 @@ Friend Class DatabaseNode
         End If
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index2
+        Me.ImageIndex = AppConfig.DatabaseImage
         ' The same index is used for both states, so the icon does not change when the node is
         ' selected.
-        Me.SelectedImageIndex = AppConfig.Index2
+        Me.SelectedImageIndex = AppConfig.DatabaseImage
 
         'キー設定
         MyBase.QueryKey = "DB"
@@ -176,8 +176,8 @@ Friend Class CacheHitRatioNode
         MyBase.Text = "キャッシュヒット率"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index3
-        Me.SelectedImageIndex = AppConfig.Index3
+        Me.ImageIndex = AppConfig.CacheHitRatioImage
+        Me.SelectedImageIndex = AppConfig.CacheHitRatioImage
 
         'キー設定
         MyBase.QueryKey = "GCacheHitRatio"
@@ -201,8 +201,8 @@ Friend Class PhysicalBlocksReadNode
         MyBase.Text = "ディスク読込ブロック数"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index5
-        Me.SelectedImageIndex = AppConfig.Index5
+        Me.ImageIndex = AppConfig.PhysicalBlocksReadImage
+        Me.SelectedImageIndex = AppConfig.PhysicalBlocksReadImage
 
         'キー設定
         MyBase.QueryKey = "GPhysicalBlocksRead"
@@ -226,8 +226,8 @@ Friend Class LogicalBlocksReadNode
         MyBase.Text = "論理読込ブロック数"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index9
-        Me.SelectedImageIndex = AppConfig.Index9
+        Me.ImageIndex = AppConfig.LogicalBlocksReadImage
+        Me.SelectedImageIndex = AppConfig.LogicalBlocksReadImage
 
         'キー設定
         MyBase.QueryKey = "GLogicalBlocksRead"
@@ -251,8 +251,8 @@ Friend Class BackendsNode
         MyBase.Text = "セッション数"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index4
-        Me.SelectedImageIndex = AppConfig.Index4
+        Me.ImageIndex = AppConfig.BackendsImage
+        Me.SelectedImageIndex = AppConfig.BackendsImage
 
         'キー設定
         MyBase.QueryKey = "GBackends"
@@ -276,8 +276,8 @@ Friend Class BgWriterNode
         MyBase.Text = "バックグラウンドライタ"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index11
-        Me.SelectedImageIndex = AppConfig.Index11
+        Me.ImageIndex = AppConfig.BgWriterImage
+        Me.SelectedImageIndex = AppConfig.BgWriterImage
 
         'キー設定
         MyBase.QueryKey = "GBgwriter"
@@ -301,8 +301,8 @@ Friend Class SettingsNode
         MyBase.Text = "実行時パラメータ"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index10
-        Me.SelectedImageIndex = AppConfig.Index10
+        Me.ImageIndex = AppConfig.SettingsImage
+        Me.SelectedImageIndex = AppConfig.SettingsImage
 
         'キー設定
         MyBase.QueryKey = "LSettings"
@@ -326,8 +326,8 @@ Friend Class SessionActivityNode
         MyBase.Text = "セッションアクティビティ"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index6
-        Me.SelectedImageIndex = AppConfig.Index6
+        Me.ImageIndex = AppConfig.SessionActivityImage
+        Me.SelectedImageIndex = AppConfig.SessionActivityImage
 
         'キー設定
         MyBase.QueryKey = "LSessionActivity"
@@ -351,8 +351,8 @@ Friend Class LockNode
         MyBase.Text = "ロック"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index8
-        Me.SelectedImageIndex = AppConfig.Index8
+        Me.ImageIndex = AppConfig.LockImage
+        Me.SelectedImageIndex = AppConfig.LockImage
 
         'キー設定
         MyBase.QueryKey = "LLock"
@@ -376,8 +376,8 @@ Friend Class BufferCacheNode
         MyBase.Text = "バッファキャッシュ"
 
         'イメージ設定
-        Me.ImageIndex = AppConfig.Index12
-        Me.SelectedImageIndex = AppConfig.Index12
+        Me.ImageIndex = AppConfig.BufferCacheImage
+        Me.SelectedImageIndex = AppConfig.BufferCacheImage
 
         'キー設定
         MyBase.QueryKey = "LBufferCache"
