@@ -15,8 +15,8 @@ Friend Module AppConfig
         Friend Subject As String
         Friend Description As String
         Friend RecordId As Long
-        Friend Owner As String
-        Friend MaxRows As Long
+        Friend Filter As String
+        Friend ObjectId As Long
     End Structure
 
 #Region " 接続 "

@@ -29,9 +29,9 @@ Friend Class BlockReadForm
     ''' </summary>
     Friend Overrides Sub PrepareCommand()
 
-        If Me.Target.MaxRows > 0 Then
-            ' MaxRows is passed as the oid parameter. It is omitted when zero or negative.
-            Me.Command.Parameters.AddWithValue("oid", Me.Target.MaxRows)
+        If Me.Target.ObjectId > 0 Then
+            ' ObjectId is passed as the oid parameter. It is omitted when zero or negative.
+            Me.Command.Parameters.AddWithValue("oid", Me.Target.ObjectId)
         End If
 
     End Sub
@@ -55,10 +55,10 @@ Friend Class BlockReadForm
 
             If Me.Target.Subject = "DB" Then
                 If AppConfig.GetVersionNumber() >= 7.3 Then .Add("namespace")
-                ' In DB mode Owner is read without a Nothing check, so Owner must be set for
+                ' In DB mode Filter is read without a Nothing check, so Filter must be set for
                 ' DB targets.
-                If Me.Target.Owner.IndexOf("@unit=""tablerelations""") >= 0 _
-                    Or Me.Target.Owner.IndexOf("@unit=""objectindividual""") >= 0 Then
+                If Me.Target.Filter.IndexOf("@unit=""tablerelations""") >= 0 _
+                    Or Me.Target.Filter.IndexOf("@unit=""objectindividual""") >= 0 Then
 
                     .Add("otype")
                 End If
@@ -103,10 +103,10 @@ Friend Class BlockReadForm
         End Select
         Me.LegendTableStyle.GridColumnStyles.Add(l_oColumnOBJ)
 
-        If (Me.Target.Owner Is Nothing) = False Then
+        If (Me.Target.Filter Is Nothing) = False Then
 
-            If Me.Target.Owner.IndexOf("@unit=""tablerelations""") >= 0 _
-                Or Me.Target.Owner.IndexOf("@unit=""objectindividual""") >= 0 Then
+            If Me.Target.Filter.IndexOf("@unit=""tablerelations""") >= 0 _
+                Or Me.Target.Filter.IndexOf("@unit=""objectindividual""") >= 0 Then
 
                 ' オブジェクトタイプ
                 real_oColumnOTYPE = New PlainColumn
@@ -154,8 +154,8 @@ Friend Class BlockReadForm
             If AppConfig.GetVersionNumber() >= 7.3 Then
                 l_rowNewData.Item("namespace") = l_oReader.Item("namespace")
             End If
-            If Me.Target.Owner.IndexOf("@unit=""tablerelations""") >= 0 _
-                Or Me.Target.Owner.IndexOf("@unit=""objectindividual""") >= 0 Then
+            If Me.Target.Filter.IndexOf("@unit=""tablerelations""") >= 0 _
+                Or Me.Target.Filter.IndexOf("@unit=""objectindividual""") >= 0 Then
 
                 l_rowNewData.Item("otype") = l_oReader.Item("relkind")
             End If
@@ -240,8 +240,8 @@ Friend Class BlockReadForm
             If Me.Target.Subject = "DB" AndAlso AppConfig.GetVersionNumber() >= 7.3 Then
                 p_rowPrevData.Item("namespace") = l_oReader.Item("namespace")
             End If
-            If Me.Target.Subject = "DB" AndAlso (Me.Target.Owner.IndexOf("@unit=""tablerelations""") >= 0 _
-                Or Me.Target.Owner.IndexOf("@unit=""objectindividual""") >= 0) Then
+            If Me.Target.Subject = "DB" AndAlso (Me.Target.Filter.IndexOf("@unit=""tablerelations""") >= 0 _
+                Or Me.Target.Filter.IndexOf("@unit=""objectindividual""") >= 0) Then
                 p_rowPrevData.Item("otype") = l_oReader.Item("relkind")
             End If
             p_rowPrevData.Item("object") = l_oReader.Item("oname")
@@ -287,7 +287,7 @@ Friend Class BlockReadForm
             Dim l_iTmp As Integer
             Dim l_sTYPE As String
 
-            If Me.Target.Owner.IndexOf("@unit=""tablesummary""") >= 0 Then
+            If Me.Target.Filter.IndexOf("@unit=""tablesummary""") >= 0 Then
                 l_sTYPE = "table"
             Else
                 ' Grid columns run color, oid, [namespace], object, otype. Without the
@@ -320,17 +320,17 @@ Friend Class BlockReadForm
                                 l_sParams(0, 1) = Convert.ToString(l_iTmp1)
                                 l_iTmp1 = CType(Me.QueryScalar(l_sSQLSpace, l_sSQLID, l_sParams), Int32)
                             Loop While l_iTmp1 <> 0
-                            l_oStatusInfo.MaxRows = l_sParams(0, 1)
+                            l_oStatusInfo.ObjectId = l_sParams(0, 1)
                         Case Else
                             l_sParams(0, 1) = Me.LegendGrid(p_iGridRow, 1)
-                            l_oStatusInfo.MaxRows = CType(Me.QueryScalar(l_sSQLSpace, l_sSQLID, l_sParams), Long)
+                            l_oStatusInfo.ObjectId = CType(Me.QueryScalar(l_sSQLSpace, l_sSQLID, l_sParams), Long)
                     End Select
                 Case Else
-                    l_oStatusInfo.MaxRows = Me.LegendGrid(p_iGridRow, 1)
+                    l_oStatusInfo.ObjectId = Me.LegendGrid(p_iGridRow, 1)
             End Select
             ' A drill-down always opens a DB-level tablerelations view, whatever the current
             ' unit.
-            l_oStatusInfo.Owner = "@unit=""tablerelations"""
+            l_oStatusInfo.Filter = "@unit=""tablerelations"""
         End If
 
         MainForm.OpenReport(l_oStatusInfo)

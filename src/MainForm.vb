@@ -182,10 +182,10 @@ Friend Class MainForm
                 newsub = MonitorFormBase.GetOrCreateView(set1name)
                 newsub.Show()
             Case "GPhysicalBlocksRead", "GLogicalBlocksRead"
-                ' A DB-level block-read request without an owner filter gets the same
+                ' A DB-level block-read request without a Filter gets the same
                 ' table-summary filter as the context menu item.
-                If set1name.Owner Is Nothing And set1name.Subject = "DB" Then
-                    set1name.Owner = "@withoutcatalog=""true"" and @unit=""tablesummary"""
+                If set1name.Filter Is Nothing And set1name.Subject = "DB" Then
+                    set1name.Filter = "@withoutcatalog=""true"" and @unit=""tablesummary"""
                 End If
                 Dim newsub As Form
                 newsub = MonitorFormBase.GetOrCreateView(set1name)
@@ -353,7 +353,7 @@ Friend Class MainForm
 		setting.Subject = pselected.QueryKey
 		setting.Description = pselected.Text
 		setting.RecordId = pselected.NodeId
-		setting.Owner = "@withoutcatalog=""true"" and @unit=""tablesummary"""
+		setting.Filter = "@withoutcatalog=""true"" and @unit=""tablesummary"""
 		OpenReport(setting)
 	End Sub
 
@@ -364,7 +364,7 @@ Friend Class MainForm
 		setting.Subject = pselected.QueryKey
 		setting.Description = pselected.Text
 		setting.RecordId = pselected.NodeId
-		setting.Owner = "@withoutcatalog=""true"" and @unit=""objectindividual"""
+		setting.Filter = "@withoutcatalog=""true"" and @unit=""objectindividual"""
 		OpenReport(setting)
 	End Sub
 

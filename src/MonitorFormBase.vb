@@ -111,15 +111,15 @@ Friend MustInherit Class MonitorFormBase
         End If
 
         Dim SQLstring As String
-        Dim aHostWhere As String = ""
-        If Target.Owner Is Nothing Then
+        Dim aFilter As String = ""
+        If Target.Filter Is Nothing Then
         Else
-            ' Owner is added as one more XPath predicate inside the brackets.
-            aHostWhere = " and " & Target.Owner
+            ' Filter is added as one more XPath predicate inside the brackets.
+            aFilter = " and " & Target.Filter
         End If
         ' This selects the sql node whose version range covers the server. For example, with
-        ' version number 84 and no Owner it reads "…sql[@pgverfrom <= 84 and @pgverto >= 84]".
-        SQLstring = itemPath & "sql[@pgverfrom <= " & AppConfig.GetVersionNumber() & " and @pgverto >= " & AppConfig.GetVersionNumber() & aHostWhere & "]"
+        ' version number 84 and no Filter it reads "…sql[@pgverfrom <= 84 and @pgverto >= 84]".
+        SQLstring = itemPath & "sql[@pgverfrom <= " & AppConfig.GetVersionNumber() & " and @pgverto >= " & AppConfig.GetVersionNumber() & aFilter & "]"
 
         Command = New NpgsqlCommand(SelectXmlValue(SQLstring), Connection)
 
@@ -133,7 +133,7 @@ Friend MustInherit Class MonitorFormBase
 
     ''' <summary>コネクションを取得し、値を返す</summary>
     Friend Function QueryScalar(ByVal itemPath As String, _
-    Optional ByVal Hostwhere As String = "", _
+    Optional ByVal filter As String = "", _
     Optional ByVal values As String(,) = Nothing) As String
         '接続
         Dim aKey As String = itemPath & "connect"
@@ -152,12 +152,12 @@ Friend MustInherit Class MonitorFormBase
             Connection.Open()
         End If
 
-        ' An empty Hostwhere adds no predicate at all.
-        If Hostwhere <> "" Then
-            Hostwhere = " and " & Hostwhere
+        ' An empty filter adds no predicate at all.
+        If filter <> "" Then
+            filter = " and " & filter
         End If
         Dim SQLstring As String
-        SQLstring = itemPath & "sql[@pgverfrom <= " & AppConfig.GetVersionNumber() & " and @pgverto >= " & AppConfig.GetVersionNumber() & Hostwhere & "]"
+        SQLstring = itemPath & "sql[@pgverfrom <= " & AppConfig.GetVersionNumber() & " and @pgverto >= " & AppConfig.GetVersionNumber() & filter & "]"
 
         ScalarCommand = New NpgsqlCommand(SelectXmlValue(SQLstring), Connection)
 

@@ -24,13 +24,13 @@ Public Class GraphTests
     End Sub
 
     ''' <summary>Opens a database view, on testdb's connection, of the database named.</summary>
-    Private Shared Function OpenOverTestdb(ByVal category As String, ByVal database As String, ByVal owner As String) As MonitorFormBase
+    Private Shared Function OpenOverTestdb(ByVal category As String, ByVal database As String, ByVal filter As String) As MonitorFormBase
         Dim request As AppConfig.GraphRequest
         request.Category = category
         request.Subject = "DB"
         request.Description = "testdb"
         request.RecordId = CLng(Server.Scalar("postgres", "select oid from pg_database where datname = @p0", database))
-        request.Owner = owner
+        request.Filter = filter
         Return Server.Open(request)
     End Function
 
@@ -127,7 +127,7 @@ Public Class GraphTests
         Dim objects As List(Of String) = Server.Column(view, "ResultTable", "object")
         Dim relations As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("t1_pkey")))
         Dim target As AppConfig.GraphRequest = CType(relations.TargetKey, AppConfig.GraphRequest)
-        Assert.Equal(CLng(Server.Scalar("testdb", "select 't1'::regclass::oid::bigint")), target.MaxRows)
+        Assert.Equal(CLng(Server.Scalar("testdb", "select 't1'::regclass::oid::bigint")), target.ObjectId)
         Assert.Equal(4, CType(Field(relations, "ResultTable"), DataTable).Rows.Count)
         ' A table made after the first read opens the same way.
         Server.Scalar("testdb", "drop table if exists appearing; create table appearing (n int)")
@@ -135,7 +135,7 @@ Public Class GraphTests
             TickUntil(view, Function() Server.Column(view, "ResultTable", "object").Contains("appearing"))
             objects = Server.Column(view, "ResultTable", "object")
             relations = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("appearing")))
-            Assert.Equal(CLng(Server.Scalar("testdb", "select 'appearing'::regclass::oid::bigint")), CType(relations.TargetKey, AppConfig.GraphRequest).MaxRows)
+            Assert.Equal(CLng(Server.Scalar("testdb", "select 'appearing'::regclass::oid::bigint")), CType(relations.TargetKey, AppConfig.GraphRequest).ObjectId)
         Finally
             Server.Scalar("testdb", "drop table if exists appearing")
         End Try

@@ -58,7 +58,7 @@ Public Class TreeTests
                 Assert.True(byObject.Visible)
             End Sub)
         Dim view As MonitorFormBase = Server.Opened(Sub() byObject.PerformClick())
-        Assert.Contains("objectindividual", CType(view.TargetKey, AppConfig.GraphRequest).Owner)
+        Assert.Contains("objectindividual", CType(view.TargetKey, AppConfig.GraphRequest).Filter)
         Run(Sub()
                 view.Close()
                 rightClick(tree.ClientSize.Height - 2)
