@@ -122,8 +122,8 @@ Friend Module AppConfig
     Friend MaxPoints As Integer = 10
     ''' <summary>1 は位置線が固定のX軸を進む、0 はスクロールする</summary>
     Friend InitialPosition As Integer = 1
-    ''' <summary>グラフの描画の SmoothingMode(4 はアンチエイリアス、3 はなし)</summary>
-    Friend SmoothingLevel As Integer = 4
+    ''' <summary>グラフの描画の SmoothingMode(AntiAlias はアンチエイリアス、None はなし)</summary>
+    Friend SmoothingLevel As Integer = Drawing2D.SmoothingMode.AntiAlias
 
     Private Function CreateIconList() As ImageList
         Dim list As New ImageList

@@ -23,15 +23,15 @@ Partial Friend Class OptionForm
         Me.goGraph.BackColor = SystemColors.Control
         Me.goGraph.Location = New Point(16, 16)
         Me.goGraph.Name = "goGraph"
-        Me.goGraph.TimeoutMilliseconds = 1440000
+        Me.goGraph.RefreshInterval = 1440000
         Me.goGraph.TabIndex = 0
-        Me.goGraph.MaxRows = 60
+        Me.goGraph.MaxPoints = 60
 
         'オプションの読み込み
-        Me.goGraph.MaxRows = AppConfig.MaxPoints
+        Me.goGraph.MaxPoints = AppConfig.MaxPoints
         ' Saved values replace the fixed defaults set just above. LoadOptions then applies them
         ' again, together with view mode and smoothing.
-        Me.goGraph.TimeoutMilliseconds = AppConfig.RefreshInterval
+        Me.goGraph.RefreshInterval = AppConfig.RefreshInterval
         LoadOptions()
 
         'ライセンスが無効なら、OKボタンを無効にする
@@ -82,9 +82,9 @@ Partial Friend Class OptionForm
         Dim root As System.Xml.XmlElement
         'グラフの更新間隔の取得（整数値保障）
         Try
-            ' Convert.ToInt32 throws on non-numeric or out-of-range input, and the outer Catch
+            ' RefreshInterval throws on non-numeric or out-of-range input, and the outer Catch
             ' reports that as an interval error.
-            Dim value As Integer = Convert.ToInt32(Me.goGraph.TimeoutMilliseconds)
+            Dim value As Integer = Me.goGraph.RefreshInterval
             If (value <= 0) Then
                 MessageBox.Show("グラフの更新間隔には0より大きい値を入力してください。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 MyClass.hasError = True
@@ -97,7 +97,7 @@ Partial Friend Class OptionForm
             Try
                 ' A conversion failure here, or any exception thrown while saving below, lands in
                 ' the inner Catch. Only a conversion failure is reported as an X-axis scale error.
-                value = Convert.ToInt32(Me.goGraph.MaxRows)
+                value = Me.goGraph.MaxPoints
                 If (value <= 0) Then
                     MessageBox.Show("グラフのX軸スケールには0より大きい値を入力してください。", "入力エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     MyClass.hasError = True
@@ -110,8 +110,8 @@ Partial Friend Class OptionForm
                 ' this session even if saving fails.
                 AppConfig.RefreshInterval = interval
                 AppConfig.MaxPoints = value
-                AppConfig.InitialPosition = Me.goGraph.ModeChoice
-                AppConfig.SmoothingLevel = Me.goGraph.LevelCode
+                AppConfig.InitialPosition = Me.goGraph.ViewType
+                AppConfig.SmoothingLevel = Me.goGraph.SmoothingLevel
                 AppConfig.GridFont = graphFont
 
                 '全てのOKの時、設定を保存する
@@ -147,7 +147,7 @@ Partial Friend Class OptionForm
 
                     'グラフの時系列/最新を追加
                     element = doc.CreateElement("GraphViewType")
-                    element.InnerText = Me.goGraph.ModeChoice
+                    element.InnerText = Me.goGraph.ViewType
                     root.AppendChild(element)
 
                     'アンチエイリアスオプション
@@ -206,10 +206,10 @@ Partial Friend Class OptionForm
     ''' </summary>
     Private Sub LoadOptions()
         'グラフデフォルト値設定
-        Me.goGraph.TimeoutMilliseconds = AppConfig.RefreshInterval
-        Me.goGraph.MaxRows = AppConfig.MaxPoints
-        Me.goGraph.ModeChoice = AppConfig.InitialPosition
-        Me.goGraph.LevelCode = AppConfig.SmoothingLevel
+        Me.goGraph.RefreshInterval = AppConfig.RefreshInterval
+        Me.goGraph.MaxPoints = AppConfig.MaxPoints
+        Me.goGraph.ViewType = AppConfig.InitialPosition
+        Me.goGraph.SmoothingLevel = AppConfig.SmoothingLevel
         'フォントを設定
         MyClass.graphFont = AppConfig.GridFont
 

@@ -1,37 +1,37 @@
 Partial Class OptionsPanel
 
     ''' <summary>
-    ''' Reads the text of spin_edit_timeout. Text that is not an integer makes Convert.ToInt32
+    ''' Reads the text of txtMaxPoints. Text that is not an integer makes Convert.ToInt32
     ''' throw.
     ''' </summary>
-    Friend Property MaxRows() As Integer
+    Friend Property MaxPoints() As Integer
         Get
-            Return System.Convert.ToInt32(Me.spin_edit_timeout.Text.Trim)
+            Return System.Convert.ToInt32(Me.txtMaxPoints.Text.Trim)
         End Get
         Set(ByVal Value As Integer)
-            Me.spin_edit_timeout.Text = System.Convert.ToString(Value)
+            Me.txtMaxPoints.Text = System.Convert.ToString(Value)
         End Set
     End Property
 
     ''' <summary>
-    ''' Seconds in track_bar_interval converted to milliseconds. For example, "5" gives 5000, and
+    ''' Seconds in txtInterval converted to milliseconds. For example, "5" gives 5000, and
     ''' setting 5000 writes "5".
     ''' </summary>
-    Friend Property TimeoutMilliseconds() As Integer
+    Friend Property RefreshInterval() As Integer
         Get
-            Return System.Convert.ToInt32(Me.track_bar_interval.Text.Trim) * 1000
+            Return System.Convert.ToInt32(Me.txtInterval.Text.Trim) * 1000
         End Get
         Set(ByVal Value As Integer)
-            Me.track_bar_interval.Text = System.Convert.ToString(Value \ 1000)
+            Me.txtInterval.Text = System.Convert.ToString(Value \ 1000)
         End Set
     End Property
     ''' <summary>
-    ''' Returns only 0 (not side by side) or 1. Setting any nonzero value selects side by side, so 2
+    ''' Returns only 0 (time series) or 1 (latest). Setting any nonzero value selects latest, so 2
     ''' reads back as 1.
     ''' </summary>
-    Friend Property ModeChoice() As Integer
+    Friend Property ViewType() As Integer
         Get
-            If Me.radio_button_psql_result_display_type_doesnt_side_by_side.Checked = True Then
+            If Me.rdoTimeSeries.Checked = True Then
                 Return 0
             Else
                 Return 1
@@ -39,31 +39,31 @@ Partial Class OptionsPanel
         End Get
         Set(ByVal Value As Integer)
             If Value = 0 Then
-                Me.radio_button_psql_result_display_type_doesnt_side_by_side.Checked = True
+                Me.rdoTimeSeries.Checked = True
             Else
-                Me.radio_button_psql_result_display_type_is_side_by_side.Checked = True
+                Me.rdoLatest.Checked = True
             End If
         End Set
     End Property
 
 
     ''' <summary>
-    ''' Returns only 4 (box checked) or 3. Setting any value other than 4 clears the box, so it
-    ''' reads back as 3.
+    ''' Returns only SmoothingMode.AntiAlias (box checked) or SmoothingMode.None. Setting any other
+    ''' value clears the box, so it reads back as None.
     ''' </summary>
-    Friend Property LevelCode() As Integer
+    Friend Property SmoothingLevel() As Integer
         Get
-            If Me.chkPreserveCaseInPSQL.Checked = True Then
-                Return 4
+            If Me.chkAntiAlias.Checked = True Then
+                Return Drawing2D.SmoothingMode.AntiAlias
             Else
-                Return 3
+                Return Drawing2D.SmoothingMode.None
             End If
         End Get
         Set(ByVal Value As Integer)
-            If Value = 4 Then
-                Me.chkPreserveCaseInPSQL.Checked = True
+            If Value = Drawing2D.SmoothingMode.AntiAlias Then
+                Me.chkAntiAlias.Checked = True
             Else
-                Me.chkPreserveCaseInPSQL.Checked = False
+                Me.chkAntiAlias.Checked = False
             End If
         End Set
     End Property
