@@ -7,7 +7,6 @@ Class BgWriterForm
 	Friend Sub New(ByVal sett As AppConfig.GraphRequest)
 		MyBase.New(sett)
 
-		'First
 		AddHandler Me.LegendGrid.MouseDown, AddressOf Me.OnGridMouseDown
 		AddHandler Me.LegendGrid.DoubleClick, AddressOf Me.OnGridDoubleClick
 
@@ -72,7 +71,7 @@ Class BgWriterForm
 		Me.LegendTableStyle.GridColumnStyles.Add(ColumnStyleGraphRate)
 	End Sub
 
-	Friend Overrides Sub ConfigureGrid()
+	Friend Overrides Sub DefineSeries()
 		' Each name is looked up both as a reader column and as a ChartTable column, so it must
 		' exist in both.
 		Dim BgWriteInfo(,) As String = New String(,) _
@@ -85,13 +84,13 @@ Class BgWriterForm
 							{"buffers_backend", "buffers_backend"}, _
 							{"buffers_alloc", "buffers_alloc"} _
 						}
-		Me.Samples = BgWriteInfo
+		Me.Series = BgWriteInfo
 	End Sub
 
 	Friend Overrides Sub AddSeriesRow(ByVal ind As Integer, ByVal key As String)
 		With Me.Reader
 			Dim Entry As DataRow
-			Dim topValue As Int64
+			Dim totalValue As Int64
 
 			'値を設定する
 			Entry = Me.ResultTable.NewRow()
@@ -99,12 +98,12 @@ Class BgWriterForm
 			'それぞれの項目に値をセット
 			Entry.Item("color") = ind
 			Entry.Item("statistics") = key
-			topValue = CType(.Item(key), Int64)
+			totalValue = CType(.Item(key), Int64)
 			Entry.Item("current") = 0
 			Entry.Item("max") = 0
 			' The first reading only seeds total. The first sample's delta is measured from it,
 			' and current and max start at 0.
-			Entry.Item("total") = topValue
+			Entry.Item("total") = totalValue
 			Entry.Item("graphrate") = 1
 			Entry.Item("graphrateview") = "1 / 1"
 
@@ -112,9 +111,8 @@ Class BgWriterForm
 		End With
 	End Sub
 
-	Friend Overrides Sub ReadRowValues(ByRef value As Int64, ByRef row As DataRow, ByVal key As String, ByRef master As System.Data.DataRow, ByRef topValue As Int64)
+	Friend Overrides Sub ReadRowValues(ByRef index As Int64, ByRef row As DataRow, ByVal key As String, ByRef sample As System.Data.DataRow, ByRef maxY As Int64)
 		With Me.Reader
-			Dim Warn As Boolean
 			Dim currentValue As Int64
 			Dim totalValue As Int64
 			Try
@@ -125,7 +123,7 @@ Class BgWriterForm
 					row.Item("current") = currentValue
 					row.Item("max") = System.Math.Max(row.Item("max"), currentValue)
 					row.Item("total") = totalValue
-					master.Item(key + "__ORG") = currentValue
+					sample.Item(key + "__ORG") = currentValue
 					' The divisor only grows. A delta of 4321 gives Log10 3.63, so the divisor is
 					' 10^3 = 1000, the legend shows "1 / 1000" and the plot shows 4.321. A delta
 					' of 0 never reaches here, since 1 / graphrate is at least 1.
@@ -140,12 +138,11 @@ Class BgWriterForm
 			Catch exIOQ As System.IndexOutOfRangeException
 				' An IndexOutOfRangeException, such as from a counter the reader lacks, ends the
 				' pass. Rows after it keep their previous values.
-				Warn = True
 			End Try
 		End With
 	End Sub
 
-	Friend Overrides Sub OnPositionChanged(ByVal value As Int64)
+	Friend Overrides Sub OnLegendRowDoubleClick(ByVal row As Int64)
 		'GRAPH用
 	End Sub
 End Class

@@ -45,7 +45,7 @@ Friend Class BlockReadForm
         Dim l_oColumnOBJ As PlainColumn
         Dim l_oColumnMAX As RightAlignedColumn
         Dim l_oColumnTTL As RightAlignedColumn
-        Dim real_oColumnOTYPE As PlainColumn
+        Dim l_oColumnOTYPE As PlainColumn
         Dim l_oColumnNSP As PlainColumn
 
         With Me.ResultTable.Columns
@@ -78,12 +78,12 @@ Friend Class BlockReadForm
         ' OID
         l_oColumnOID = New RightAlignedColumn
         l_oColumnOID.MappingName = "oid"
-        ' Width 0 hides the OID but keeps it at grid column 1, which OnPositionChanged reads.
+        ' Width 0 hides the OID but keeps it at grid column 1, which OnLegendRowDoubleClick reads.
         l_oColumnOID.Width = 0
         Me.LegendTableStyle.GridColumnStyles.Add(l_oColumnOID)
 
         ' The order column styles are added in fixes the grid column indexes used in
-        ' OnPositionChanged.
+        ' OnLegendRowDoubleClick.
         If Me.Target.Subject = "DB" And AppConfig.GetVersionNumber() >= 7.3 Then
             ' Namespace
             l_oColumnNSP = New PlainColumn
@@ -109,10 +109,10 @@ Friend Class BlockReadForm
                 Or Me.Target.Filter.IndexOf("@unit=""objectindividual""") >= 0 Then
 
                 ' オブジェクトタイプ
-                real_oColumnOTYPE = New PlainColumn
-                real_oColumnOTYPE.MappingName = "otype"
-                real_oColumnOTYPE.HeaderText = "タイプ"
-                Me.LegendTableStyle.GridColumnStyles.Add(real_oColumnOTYPE)
+                l_oColumnOTYPE = New PlainColumn
+                l_oColumnOTYPE.MappingName = "otype"
+                l_oColumnOTYPE.HeaderText = "タイプ"
+                Me.LegendTableStyle.GridColumnStyles.Add(l_oColumnOTYPE)
 
             End If
 
@@ -268,7 +268,7 @@ Friend Class BlockReadForm
     ''' <summary>
     ''' データグリッドダブルクリック時のオブジェクト追加状態情報作成
     ''' </summary>
-    Friend Overrides Sub OnPositionChanged(ByVal p_iGridRow As Long)
+    Friend Overrides Sub OnLegendRowDoubleClick(ByVal p_iGridRow As Long)
         Dim l_oStatusInfo As AppConfig.GraphRequest
 
         l_oStatusInfo = New AppConfig.GraphRequest
@@ -284,7 +284,7 @@ Friend Class BlockReadForm
         Else
             l_oStatusInfo.Description = Me.Target.Description
             l_oStatusInfo.RecordId = Me.Target.RecordId
-            Dim l_iTmp As Integer
+            Dim l_iTypeColumn As Integer
             Dim l_sTYPE As String
 
             If Me.Target.Filter.IndexOf("@unit=""tablesummary""") >= 0 Then
@@ -293,11 +293,11 @@ Friend Class BlockReadForm
                 ' Grid columns run color, oid, [namespace], object, otype. Without the
                 ' namespace column (7.2) the type sits at index 3, otherwise at 4.
                 If AppConfig.GetVersionNumber() = 7.2 Then
-                    l_iTmp = 3
+                    l_iTypeColumn = 3
                 Else
-                    l_iTmp = 4
+                    l_iTypeColumn = 4
                 End If
-                l_sTYPE = Me.LegendGrid(p_iGridRow, l_iTmp)
+                l_sTYPE = Me.LegendGrid(p_iGridRow, l_iTypeColumn)
             End If
 
             Select Case l_sTYPE
@@ -307,19 +307,19 @@ Friend Class BlockReadForm
                     Dim l_sSQLID As String = "@unit=""getobject"" and @type=""" & l_sTYPE & """"
                     Dim l_sParams As String(,) = New String(0, 1) {}
                     l_sParams(0, 0) = "oid"
-                    Dim l_iTmp1 As Integer
+                    Dim l_iOid As Integer
 
                     Select Case l_sTYPE
 
                         Case "table"
-                            l_iTmp1 = Convert.ToInt32(Me.LegendGrid(p_iGridRow, 1))
+                            l_iOid = Convert.ToInt32(Me.LegendGrid(p_iGridRow, 1))
 
                             ' Repeats the getobject query with the returned OID until it
                             ' returns 0. The last OID sent, not the 0, becomes the target.
                             Do
-                                l_sParams(0, 1) = Convert.ToString(l_iTmp1)
-                                l_iTmp1 = CType(Me.QueryScalar(l_sSQLSpace, l_sSQLID, l_sParams), Int32)
-                            Loop While l_iTmp1 <> 0
+                                l_sParams(0, 1) = Convert.ToString(l_iOid)
+                                l_iOid = CType(Me.QueryScalar(l_sSQLSpace, l_sSQLID, l_sParams), Int32)
+                            Loop While l_iOid <> 0
                             l_oStatusInfo.ObjectId = l_sParams(0, 1)
                         Case Else
                             l_sParams(0, 1) = Me.LegendGrid(p_iGridRow, 1)

@@ -159,48 +159,48 @@ Friend Class CacheHitRatioForm
 
     End Sub
 
-    Friend Overrides Sub ReadRowValues(ByRef a00 As Long, _
-    ByRef a01 As DataRow, _
-    ByVal item_Current As String, _
-    ByRef a11 As DataRow, _
-    ByRef a10 As Long)
+    Friend Overrides Sub ReadRowValues(ByRef index As Long, _
+    ByRef legendRow As DataRow, _
+    ByVal key As String, _
+    ByRef sample As DataRow, _
+    ByRef maxY As Long)
 
         Dim aCurrent As Double
-        Dim DataAll As Long
-        Dim ReadCounter As Long
-        Dim ReadAll As Long
+        Dim fetchedDelta As Long
+        Dim fetched As Long
+        Dim hit As Long
 
         With Reader
-            ReadCounter = .Item("blks_fetched")
-            ReadAll = .Item("blks_hit")
+            fetched = .Item("blks_fetched")
+            hit = .Item("blks_hit")
 
             With ResultTable
-                a01 = .Rows(a00)
+                legendRow = .Rows(index)
             End With
 
             ' The current ratio covers only this interval. For example, totals going from 1000
             ' fetched / 900 hit to 1500 / 1380 give 480 / 500 = 96.
-            DataAll = ReadCounter - a01.Item("total_blks_fetched")
+            fetchedDelta = fetched - legendRow.Item("total_blks_fetched")
             ' An interval with no fetches reports 100 and leaves min unchanged, though max
             ' still sees 100.
-            If DataAll = 0 Then
+            If fetchedDelta = 0 Then
                 aCurrent = 100
             Else
-                aCurrent = (100 * (ReadAll - a01.Item("total_blks_hit"))) / DataAll
-                a01.Item("min") = Math.Min(CDbl(a01.Item("min")), aCurrent)
+                aCurrent = (100 * (hit - legendRow.Item("total_blks_hit"))) / fetchedDelta
+                legendRow.Item("min") = Math.Min(CDbl(legendRow.Item("min")), aCurrent)
             End If
 
-            a01.Item("max") = Math.Max(CDbl(a01.Item("max")), aCurrent)
-            a01.Item("current") = aCurrent
+            legendRow.Item("max") = Math.Max(CDbl(legendRow.Item("max")), aCurrent)
+            legendRow.Item("current") = aCurrent
 
-            a01.Item("total_blks_fetched") = ReadCounter
-            a01.Item("total_blks_hit") = ReadAll
+            legendRow.Item("total_blks_fetched") = fetched
+            legendRow.Item("total_blks_hit") = hit
             ' Avg is the lifetime ratio of the cumulative counters, not a mean of the samples.
-            If (ReadCounter = 0) Then a01.Item("avg") = 100 Else a01.Item("avg") = ((100 * ReadAll) / ReadCounter)
-            a11.Item(item_Current) = aCurrent
+            If (fetched = 0) Then legendRow.Item("avg") = 100 Else legendRow.Item("avg") = ((100 * hit) / fetched)
+            sample.Item(key) = aCurrent
 
             ' Advances so the next call updates the next legend row.
-            a00 += 1
+            index += 1
 
         End With
 

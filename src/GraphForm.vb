@@ -83,7 +83,7 @@ Friend MustInherit Class GraphForm
     Friend MustOverride Sub OnRefreshTimerElapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
 
     ''' <summary>凡例の行がダブルクリックされた時</summary>
-    Friend Overridable Sub OnPositionChanged(ByVal row As Long)
+    Friend Overridable Sub OnLegendRowDoubleClick(ByVal row As Long)
     End Sub
 
     Protected Sub OnGridMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -97,7 +97,7 @@ Friend MustInherit Class GraphForm
 
     Protected Sub OnGridDoubleClick(ByVal sender As Object, ByVal e As EventArgs)
         If Me.mouseRow >= 0 AndAlso Me.mouseRow < Me.ResultTable.Rows.Count Then
-            Me.OnPositionChanged(Me.mouseRow)
+            Me.OnLegendRowDoubleClick(Me.mouseRow)
         End If
     End Sub
 
@@ -112,19 +112,19 @@ Friend MustInherit Class GraphForm
     End Sub
 
     ''' <summary>
-    ''' Recursively sets "current" to 0 for each row whose oid is below item_current. It expects
-    ''' a00 to be ResultTable.Rows(DataCounter), rows sorted by ascending oid, and a row with
-    ''' oid &gt;= item_current to exist.
+    ''' Recursively sets "current" to 0 for each row whose oid is below the given oid. It expects
+    ''' row to be ResultTable.Rows(index), rows sorted by ascending oid, and a row with an oid
+    ''' &gt;= the given one to exist.
     ''' </summary>
-    Friend Sub ResetCurrentRows(ByRef a00 As DataRow, ByRef item_current As String, ByRef DataCounter As Long)
+    Friend Sub ResetCurrentRows(ByRef row As DataRow, ByRef oid As String, ByRef index As Long)
 
-        If (Convert.ToInt64(a00.Item("oid")) < Convert.ToInt64(item_current)) Then
-            a00 = ResultTable.Rows(CInt(DataCounter))
-            a00.Item("current") = 0
-            DataCounter += 1
+        If (Convert.ToInt64(row.Item("oid")) < Convert.ToInt64(oid)) Then
+            row = ResultTable.Rows(CInt(index))
+            row.Item("current") = 0
+            index += 1
 
-            a00 = ResultTable.Rows(CInt(DataCounter))
-            ResetCurrentRows(a00, item_current, DataCounter)
+            row = ResultTable.Rows(CInt(index))
+            ResetCurrentRows(row, oid, index)
         End If
 
     End Sub

@@ -249,7 +249,7 @@ Friend MustInherit Class MonitorFormBase
     ''' <summary>
     ''' Does nothing by default; subclasses fill the chart row and legend statistics.
     ''' </summary>
-    Friend Overridable Sub ReadRowValues(ByRef a00 As Long, ByRef a01 As DataRow, ByVal ItemCurrent As String, ByRef a11 As DataRow, ByRef a10 As Long)
+    Friend Overridable Sub ReadRowValues(ByRef index As Long, ByRef legendRow As DataRow, ByVal key As String, ByRef sample As DataRow, ByRef maxY As Long)
 
     End Sub
 

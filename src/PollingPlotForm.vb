@@ -6,7 +6,7 @@ Friend MustInherit Class PollingPlotForm
     Inherits GraphForm
 
     ''' <summary>Yディメンションの定義</summary>
-    Protected Samples As System.Array
+    Protected Series As System.Array
 
     ''' <summary>基本設定</summary>
     ''' <remarks></remarks>
@@ -16,32 +16,28 @@ Friend MustInherit Class PollingPlotForm
 
     ''' <summary>NPlotのための処理</summary>
     Friend Overrides Sub LoadGraphData()
-        Dim aArray00 As DataColumn
-        Dim row01 As DataRow
-        Dim aYPlots As Integer()
+        Dim aXColumn As DataColumn
+        Dim aRow As DataRow
         Dim Y_Count As Integer
-        Dim aArray11 As DataColumn
-        Dim aArray01 As DataColumn
+        Dim aPlotColumn As DataColumn
+        Dim aValueColumn As DataColumn
         Dim line As NPlot.LinePlot
 
         Dim aException As Exception
 
         Try
-            ' The array has MaxPoints + Position + 1 entries, matching the rows prefilled
-            ' below.
-            ReDim aYPlots(AppConfig.MaxPoints + Position)
             DefineColumns()
-            ConfigureGrid()
+            DefineSeries()
 
             LegendGrid.TableStyles.Add(LegendTableStyle)
             '乖離計算用Column
-            aArray00 = New DataColumn()
-            With aArray00
+            aXColumn = New DataColumn()
+            With aXColumn
                 .DataType = System.Type.GetType("System.Int16")
                 .ColumnName = "-ABS"
                 .DefaultValue = 0
             End With
-            ChartTable.Columns.Add(aArray00)
+            ChartTable.Columns.Add(aXColumn)
 
             With Reader
                 ' AddSeriesRow reads the current reader row, so Read must come before the
@@ -49,36 +45,36 @@ Friend MustInherit Class PollingPlotForm
                 .Read()
 
                 'Yディメンションの数（Count - 1）だけ回り
-                For Y_Count = 0 To Samples.GetLength(0) - 1
+                For Y_Count = 0 To Series.GetLength(0) - 1
 
-                    aArray01 = New DataColumn()
-                    With aArray01
+                    aValueColumn = New DataColumn()
+                    With aValueColumn
                         .DataType = System.Type.GetType("System.Double")
                         ' Values are written to the "__ORG" column. The plotted column is an
                         ' expression copying it, and expression columns cannot be assigned
                         ' directly.
-                        .ColumnName = Samples(Y_Count, 0) & "__ORG"
+                        .ColumnName = Series(Y_Count, 0) & "__ORG"
                         .DefaultValue = CDec(0)
                     End With
-                    ChartTable.Columns.Add(aArray01)
+                    ChartTable.Columns.Add(aValueColumn)
 
-                    aArray11 = New DataColumn()
-                    With aArray11
+                    aPlotColumn = New DataColumn()
+                    With aPlotColumn
                         .DataType = System.Type.GetType("System.Double")
-                        .ColumnName = Samples(Y_Count, 0)
+                        .ColumnName = Series(Y_Count, 0)
                         .DefaultValue = CDec(0)
-                        .Expression = Samples(Y_Count, 0) & "__ORG"
+                        .Expression = Series(Y_Count, 0) & "__ORG"
                     End With
-                    ChartTable.Columns.Add(aArray11)
+                    ChartTable.Columns.Add(aPlotColumn)
 
-                    AddSeriesRow(Y_Count, Samples(Y_Count, 1))
+                    AddSeriesRow(Y_Count, Series(Y_Count, 1))
 
                     line = New NPlot.LinePlot()
                     With line
                         .DataSource = ChartTable
                         '-ABSが乖離計算結果
                         '__ORGがオリジナル結果
-                        .OrdinateData = Samples(Y_Count, 0)
+                        .OrdinateData = Series(Y_Count, 0)
                         'ｘはabsをデフォルトで置く
                         If (Position = 1) Then .AbscissaData = "-ABS"
 
@@ -104,23 +100,17 @@ Friend MustInherit Class PollingPlotForm
             ' This relies on DefineColumns having added the colour indicator as style 0.
             LegendTableStyle.GridColumnStyles(1).Width = MeasureColumnWidth(LegendGrid, "statistics")
 
-            Dim newData As DataTable
-            newData = ChartTable
             ' For example, MaxPoints 100 and Position 1 give 102 rows with X values 0, 0, 1,
             ' …, 100.
             For Y_Count = 0 To AppConfig.MaxPoints + Position
-                row01 = newData.NewRow()
+                aRow = ChartTable.NewRow()
                 If Y_Count = 0 Then
-                    row01.Item("-ABS") = 0
+                    aRow.Item("-ABS") = 0
                 Else
-                    row01.Item("-ABS") = Y_Count - 1
+                    aRow.Item("-ABS") = Y_Count - 1
                 End If
-                newData.Rows.Add(row01)
-
-                aYPlots(Y_Count) = 0
+                ChartTable.Rows.Add(aRow)
             Next
-
-            newData = Nothing
 
         Catch aException
             ' The timer is stopped so a failing query does not raise the error again on every
@@ -136,12 +126,11 @@ Friend MustInherit Class PollingPlotForm
 
     Friend Overrides Sub OnRefreshTimerElapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         Dim row As DataRow
-        Dim aROW01 As DataRow
+        Dim aSample As DataRow
 
         Dim aItemCurrent As String
         Dim DataCounter As Long
-        Dim adttmp As Long
-        Dim irow As Integer
+        Dim aMaxY As Long
         Dim Y_Count As Long
 
         Dim aException As Exception
@@ -154,8 +143,7 @@ Friend MustInherit Class PollingPlotForm
 
             row = Nothing
 
-            adttmp = 0
-            irow = 0
+            aMaxY = 0
             '時間が来たのか?
 
             If Position < 1 Then
@@ -172,26 +160,26 @@ Friend MustInherit Class PollingPlotForm
             End If
 
             Reader = Command.ExecuteReader
-            aROW01 = ChartTable.NewRow()
+            aSample = ChartTable.NewRow()
             With Reader
                 .Read()
 
-                ' Fills aROW01 with the new sample and updates the legend statistics.
-                ReadRowValues(DataCounter, row, aItemCurrent, aROW01, adttmp)
+                ' Fills aSample with the new sample and updates the legend statistics.
+                ReadRowValues(DataCounter, row, aItemCurrent, aSample, aMaxY)
 
                 .Close()
                 Reader = Nothing
             End With
 
             If (Position < 1) Then
-                ChartTable.Rows.Add(aROW01)
+                ChartTable.Rows.Add(aSample)
             Else
                 ' Only the "__ORG" columns are copied; the plotted columns follow through
                 ' their expressions.
-                For Y_Count = 0 To Samples.GetLength(0) - 1
+                For Y_Count = 0 To Series.GetLength(0) - 1
 
                     With ChartTable.Rows(Position)
-                        .Item(Samples(Y_Count, 0) & "__ORG") = aROW01.Item(Samples(Y_Count, 0) & "__ORG")
+                        .Item(Series(Y_Count, 0) & "__ORG") = aSample.Item(Series(Y_Count, 0) & "__ORG")
                     End With
                 Next
 
@@ -200,7 +188,7 @@ Friend MustInherit Class PollingPlotForm
                 PositionLine.AbscissaValue = Position
                 Position = Position + 1
             End If
-            aROW01 = Nothing
+            aSample = Nothing
 
             Plot.Refresh()
 
@@ -213,7 +201,7 @@ Friend MustInherit Class PollingPlotForm
         End Try
     End Sub
 
-    Friend Overridable Sub ConfigureGrid()
+    Friend Overridable Sub DefineSeries()
 
     End Sub
 

@@ -46,7 +46,7 @@ Class SessionCountView
         cs = Nothing
 
         ' Keep this grid column order: oid at 0, the color indicator at 1, and the name at 2.
-        ' OnPositionChanged reads grid columns 0 and 2 by index.
+        ' OnLegendRowDoubleClick reads grid columns 0 and 2 by index.
         Dim col_oid As New RightAlignedColumn
         col_oid.MappingName = "oid"
         col_oid.HeaderText = "oid"
@@ -73,10 +73,10 @@ Class SessionCountView
     End Sub
 
     Friend Overrides Sub AddSeriesRow( _
-           ByVal width As Integer, ByVal oid As String)
+           ByVal index As Integer, ByVal oid As String)
         Dim rd As NpgsqlDataReader = Reader
         Dim newrow As DataRow = ResultTable.NewRow
-        newrow("color") = width
+        newrow("color") = index
         newrow("oid") = oid
         newrow("object") = rd("oname")
         Dim number As Long = CType(rd("numbackends"), Long)
@@ -94,9 +94,9 @@ Class SessionCountView
     ''' advanced only when an existing row is updated.
     ''' </summary>
     Friend Overrides Sub ReadRowValues( _
-           ByRef count As Long, ByRef newrow As System.Data.DataRow, _
-           ByVal oid As String, ByRef prevrow As System.Data.DataRow, ByRef sigma As Long)
-        Dim stamp_end As Boolean
+           ByRef count As Long, ByRef legendRow As System.Data.DataRow, _
+           ByVal oid As String, ByRef sample As System.Data.DataRow, ByRef sigma As Long)
+        Dim isNew As Boolean
 
         Dim rd As NpgsqlDataReader = Reader
         Dim number As Long = CType(rd("numbackends"), Long)
@@ -105,23 +105,23 @@ Class SessionCountView
             ' handled like a new oid.
             If ResultTable.Rows(count)("oid") <= rd("oid") Then
                 With ResultTable
-                    newrow = .Rows(count)
-                    ResetCurrentRows(newrow, oid, count)
-                    newrow("current") = number
-                    newrow("max") = Math.Max(newrow("max"), number)
-                    prevrow(oid) = number
+                    legendRow = .Rows(count)
+                    ResetCurrentRows(legendRow, oid, count)
+                    legendRow("current") = number
+                    legendRow("max") = Math.Max(legendRow("max"), number)
+                    sample(oid) = number
                     count = count + 1
                     ' sigma sums the session counts of all rows in this sample.
                     sigma = sigma + number
                 End With
             Else
-                stamp_end = True
+                isNew = True
             End If
         Catch exceptObj As IndexOutOfRangeException
-            stamp_end = True
+            isNew = True
         End Try
-        If stamp_end Then
-            stamp_end = False
+        If isNew Then
+            isNew = False
 
             Dim datacol As New System.Data.DataColumn
             With datacol
@@ -132,15 +132,15 @@ Class SessionCountView
             End With
             ChartTable.Columns.Add(datacol)
 
-            newrow = ResultTable.NewRow
+            legendRow = ResultTable.NewRow
             ' The color cycles through ChartColors. With 8 colors, count 9 gives index 1.
-            newrow("color") = count Mod AppConfig.ChartColors.Length
-            newrow("oid") = oid
-            newrow("object") = rd("oname")
-            newrow("current") = number
-            newrow("max") = number
-            ResultTable.Rows.Add(newrow)
-            prevrow(oid) = number
+            legendRow("color") = count Mod AppConfig.ChartColors.Length
+            legendRow("oid") = oid
+            legendRow("object") = rd("oname")
+            legendRow("current") = number
+            legendRow("max") = number
+            ResultTable.Rows.Add(legendRow)
+            sample(oid) = number
 
             Dim line As New LinePlot
             With line
@@ -161,17 +161,17 @@ Class SessionCountView
     ''' Opens session activity for one database. A cluster view takes the oid and name from the
     ''' clicked legend row, and a database view reuses its own target.
     ''' </summary>
-    Friend Overrides Sub OnPositionChanged(ByVal rownumber As Long)
-        Dim set1name As AppConfig.GraphRequest
-        set1name.Category = "LSessionActivity"
-        set1name.Subject = "DB"
+    Friend Overrides Sub OnLegendRowDoubleClick(ByVal rownumber As Long)
+        Dim request As AppConfig.GraphRequest
+        request.Category = "LSessionActivity"
+        request.Subject = "DB"
         If Target.Subject = "DBCLUSTER" Then
-            set1name.RecordId = CType(LegendGrid(rownumber, 0), Long)
-            set1name.Description = CType(LegendGrid(rownumber, 2), String)
+            request.RecordId = CType(LegendGrid(rownumber, 0), Long)
+            request.Description = CType(LegendGrid(rownumber, 2), String)
         Else
-            set1name.Description = Target.Description
-            set1name.RecordId = Target.RecordId
+            request.Description = Target.Description
+            request.RecordId = Target.RecordId
         End If
-        MainForm.OpenReport(set1name)
+        MainForm.OpenReport(request)
     End Sub
 End Class

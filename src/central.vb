@@ -251,7 +251,7 @@ Class LockMonitorForm
     End Sub
 
     '読み込んだデータを一つのレコードにまとめてデータテーブルに追加する。
-    Friend Overrides Sub AddSeriesRow(ByVal record_count As Integer, ByVal datname As String)
+    Friend Overrides Sub AddSeriesRow(ByVal index As Integer, ByVal key As String)
         ' Copies one reader row into _resultTable. The version checks here must stay in step with
         ' DefineColumns.
         Dim current_record As DataRow
@@ -374,7 +374,7 @@ Class BufferCacheForm
 
 
     '読み込んだデータを一つのレコードにまとめてデータテーブルに追加する。
-    Friend Overrides Sub AddSeriesRow(ByVal record_count As Integer, ByVal datname As String)
+    Friend Overrides Sub AddSeriesRow(ByVal index As Integer, ByVal key As String)
         Dim current_record As DataRow
         Dim data_reader As NpgsqlDataReader = Me.Reader
 

@@ -109,10 +109,10 @@ Public Class GraphTests
     Public Sub BlocksReadDrillsDownFromServerToTable()
         Dim view As MonitorFormBase = Server.OpenView("GPhysicalBlocksRead", Nothing)
         Dim databases As List(Of String) = Server.Column(view, "ResultTable", "object")
-        Dim database As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(databases.IndexOf("testdb")))
+        Dim database As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnLegendRowDoubleClick(databases.IndexOf("testdb")))
         Assert.Equal("testdb : ディスク読込ブロック数", database.Text)
         Dim tables As List(Of String) = Server.Column(database, "ResultTable", "object")
-        Dim relations As MonitorFormBase = Server.Opened(Sub() CType(database, GraphForm).OnPositionChanged(tables.IndexOf("t1")))
+        Dim relations As MonitorFormBase = Server.Opened(Sub() CType(database, GraphForm).OnLegendRowDoubleClick(tables.IndexOf("t1")))
         Dim objects As List(Of String) = Server.Column(relations, "ResultTable", "object")
         Assert.Contains("t1", objects)
         Assert.Contains("t1_pkey", objects)
@@ -125,7 +125,7 @@ Public Class GraphTests
     Public Sub BlocksReadByObjectOpensTableOfIndex()
         Dim view As MonitorFormBase = OpenOverTestdb("GLogicalBlocksRead", "testdb", "@withoutcatalog=""true"" and @unit=""objectindividual""")
         Dim objects As List(Of String) = Server.Column(view, "ResultTable", "object")
-        Dim relations As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("t1_pkey")))
+        Dim relations As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnLegendRowDoubleClick(objects.IndexOf("t1_pkey")))
         Dim target As AppConfig.GraphRequest = CType(relations.TargetKey, AppConfig.GraphRequest)
         Assert.Equal(CLng(Server.Scalar("testdb", "select 't1'::regclass::oid::bigint")), target.ObjectId)
         Assert.Equal(4, CType(Field(relations, "ResultTable"), DataTable).Rows.Count)
@@ -134,7 +134,7 @@ Public Class GraphTests
         Try
             TickUntil(view, Function() Server.Column(view, "ResultTable", "object").Contains("appearing"))
             objects = Server.Column(view, "ResultTable", "object")
-            relations = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(objects.IndexOf("appearing")))
+            relations = Server.Opened(Sub() CType(view, GraphForm).OnLegendRowDoubleClick(objects.IndexOf("appearing")))
             Assert.Equal(CLng(Server.Scalar("testdb", "select 'appearing'::regclass::oid::bigint")), CType(relations.TargetKey, AppConfig.GraphRequest).ObjectId)
         Finally
             Server.Scalar("testdb", "drop table if exists appearing")
@@ -153,7 +153,7 @@ Public Class GraphTests
             Assert.True(CLng(row("max")) >= before + 1)
         End Using
         Dim rows As List(Of String) = Server.Column(view, "ResultTable", "object")
-        Dim activity As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnPositionChanged(rows.IndexOf("otherdb")))
+        Dim activity As MonitorFormBase = Server.Opened(Sub() CType(view, GraphForm).OnLegendRowDoubleClick(rows.IndexOf("otherdb")))
         Assert.Equal("otherdb : セッションアクティビティ", activity.Text)
         Assert.Empty(Messages)
     End Sub
