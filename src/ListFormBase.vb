@@ -20,12 +20,11 @@ MustInherit Class ListFormBase
 			Me._grid.HeaderFont = AppConfig.GridFont
 			Me.tbForm.ImageList = AppConfig.IconList
 			Me.tbRefresh.ImageIndex = AppConfig.RefreshImage
-			Me.Target = sett
 
 			Me.MdiParent = AppConfig.MainForm
-			'リストのXMLのFileNameを求める。
-			Dim FileName As String = "/sqls/list/" + Me.Target.Category + "/" + Me.Target.Subject + "/"
-			Me.OpenReader(FileName)
+			'リストのXMLのパスを求める。
+			Dim itemPath As String = "/sqls/list/" + Me.Target.Category + "/" + Me.Target.Subject + "/"
+			Me.OpenReader(itemPath)
 
 			'リスト取得
 			Me._gridTableStyle.RowHeadersVisible = False
@@ -114,10 +113,10 @@ MustInherit Class ListFormBase
 	End Sub
 
 	Private Sub OnToolBarButtonClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs)
-		Dim Button As String = e.Button.Tag.ToString
+		Dim buttonTag As String = e.Button.Tag.ToString
 
 		'Toolbarの項目チェック
-		Select Case Button
+		Select Case buttonTag
 			Case "refresh"
 				' FillRows closes the reader and sets it to Nothing, so each refresh has to run
 				' Command again.

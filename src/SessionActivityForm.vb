@@ -9,9 +9,7 @@ Class SessionActivityForm
 		MyBase.New(sett)
 		Me.Text = Me.Target.Description & " : セッションアクティビティ"
 		Me.Icon = CType(AppConfig.Resources.GetObject("sessionactivity"), System.Drawing.Icon)
-		'GRAPH用
 		Me.ResourceName = "sessionactivity"
-		'第一
 		Me.tpSQL = New SqlTextTabPage("SQL文")
 		Me._tabControl.TabPages.Add(Me.tpSQL)
 		'SQL文を設定する
@@ -49,11 +47,11 @@ Class SessionActivityForm
 
 	Friend Overrides Sub DefineColumns()
 		Dim g As Graphics = Me._grid.CreateGraphics
-		Dim intCol0Width As Integer
-		Dim intCol1Width As Integer
-		Dim intCol7Width As Integer
-		Dim intCol8Width As Integer
-		Dim intCol9Width As Integer
+		Dim intWaitingWidth As Integer
+		Dim intQueryStartWidth As Integer
+		Dim intXactStartWidth As Integer
+		Dim intClientAddrWidth As Integer
+		Dim intBackendStartWidth As Integer
 
 		With Me._resultTable.Columns
 			.Add("procpid")
@@ -95,8 +93,8 @@ Class SessionActivityForm
 		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleUser)
 
 
-		intCol8Width = 0
-		intCol9Width = 0
+		intClientAddrWidth = 0
+		intBackendStartWidth = 0
 		'8.1未満はIPとBackend_startを取らない
 		If AppConfig.GetVersionNumber() >= 8.1 Then
 			Dim ColumnStyleClientAddr As New PlainColumn
@@ -108,7 +106,7 @@ Class SessionActivityForm
 			'それだと幅が足りなくなるので"x"を含めている
 			ColumnStyleClientAddr.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString("999.999.999.999x", Me._grid.Font).Width))
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleClientAddr)
-			intCol8Width = ColumnStyleClientAddr.Width
+			intClientAddrWidth = ColumnStyleClientAddr.Width
 
 			Dim ColumnStyleBackendStart As New PlainColumn
 			ColumnStyleBackendStart.MappingName = "backend_start"
@@ -120,7 +118,7 @@ Class SessionActivityForm
 			'区切りの文字が不明なため()に入れておく
 			ColumnStyleBackendStart.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString("0000/00/00x00:00:00x", Me._grid.Font).Width))
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleBackendStart)
-			intCol9Width = ColumnStyleBackendStart.Width
+			intBackendStartWidth = ColumnStyleBackendStart.Width
 		End If
 
 		Dim ColumnStyleQuery As New PlainColumn
@@ -128,7 +126,7 @@ Class SessionActivityForm
 		ColumnStyleQuery.HeaderText = "カレントSQL"
 		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleQuery)
 
-		intCol0Width = 0
+		intWaitingWidth = 0
 		'8.2未満はwaitingを取らない
 		If AppConfig.GetVersionNumber() >= 8.2 Then
 			Dim ColumnStyleWaiting As New PlainColumn
@@ -137,10 +135,10 @@ Class SessionActivityForm
 			' The column is only as wide as its header plus 16 pixels.
 			ColumnStyleWaiting.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString(ColumnStyleWaiting.HeaderText, Me._grid.Font).Width)) + 16
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleWaiting)
-			intCol0Width = ColumnStyleWaiting.Width
+			intWaitingWidth = ColumnStyleWaiting.Width
 		End If
 
-		intCol1Width = 0
+		intQueryStartWidth = 0
 		If AppConfig.GetVersionNumber() >= 7.4 Then
 			Dim ColumnStyleQueryStart As New PlainColumn
 			ColumnStyleQueryStart.MappingName = "query_start"
@@ -152,10 +150,10 @@ Class SessionActivityForm
 			'区切りの文字が不明なため()に入れておく
 			ColumnStyleQueryStart.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString("0000/00/00x00:00:00x", Me._grid.Font).Width))
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleQueryStart)
-			intCol1Width = ColumnStyleQueryStart.Width
+			intQueryStartWidth = ColumnStyleQueryStart.Width
 		End If
 
-		intCol7Width = 0
+		intXactStartWidth = 0
 		'8.3未満はtransaction_startを取らない
 		If AppConfig.GetVersionNumber() >= 8.3 Then
 			Dim ColumnStyleTransStart As New PlainColumn
@@ -168,7 +166,7 @@ Class SessionActivityForm
 			'区切りの文字が不明なため()に入れておく
 			ColumnStyleTransStart.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString("0000/00/00x00:00:00x", Me._grid.Font).Width))
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleTransStart)
-			intCol7Width = ColumnStyleTransStart.Width
+			intXactStartWidth = ColumnStyleTransStart.Width
 		End If
 
 
@@ -178,13 +176,13 @@ Class SessionActivityForm
 		ColumnStyleQuery.Width = Math.Max( _
 		 (ColumnStyleQuery.Width * 2), _
 		 (Me._grid.ClientSize.Width _
-		   - intCol1Width _
-		   - intCol7Width _
+		   - intQueryStartWidth _
+		   - intXactStartWidth _
 		   - ColumnStyleProcPid.Width _
 		   - ColumnStyleUser.Width _
-		   - intCol9Width _
-		   - intCol8Width _
-		   - intCol0Width) - 16 _
+		   - intBackendStartWidth _
+		   - intClientAddrWidth _
+		   - intWaitingWidth) - 16 _
 		 )
 		g.Dispose()
 	End Sub

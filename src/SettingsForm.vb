@@ -7,7 +7,6 @@ Class SettingsForm
 		MyBase.New(sett)
 		Me.Text = Me.Target.Description & " : 実行時パラメータ"
 		Me.Icon = CType(AppConfig.Resources.GetObject("settings"), System.Drawing.Icon)
-		'GRAPH用
 		Me.ResourceName = "settings"
 
 		Me._gridTableStyle.GridColumnStyles("name").Width = MeasureColumnWidth(Me._grid, "name")
@@ -20,7 +19,6 @@ Class SettingsForm
 	End Sub
 
 	Friend Overrides Sub DefineColumns()
-		Dim g As Graphics = Me._grid.CreateGraphics
 
 		With Me._resultTable.Columns
 			.Add("name")
@@ -34,15 +32,15 @@ Class SettingsForm
 		End With
 		Me._gridTableStyle.GridColumnStyles.Add(New ColorIndicatorColumn(Me._grid))
 
-		Dim ColumnStyleStatistics As New PlainColumn
-		ColumnStyleStatistics.MappingName = "name"
-		ColumnStyleStatistics.HeaderText = "パラメータ"
-		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleStatistics)
+		Dim ColumnStyleName As New PlainColumn
+		ColumnStyleName.MappingName = "name"
+		ColumnStyleName.HeaderText = "パラメータ"
+		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleName)
 
-		Dim ColumnStyleCurrent As New PlainColumn
-		ColumnStyleCurrent.MappingName = "setting"
-		ColumnStyleCurrent.HeaderText = "値"
-		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleCurrent)
+		Dim ColumnStyleSetting As New PlainColumn
+		ColumnStyleSetting.MappingName = "setting"
+		ColumnStyleSetting.HeaderText = "値"
+		Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleSetting)
 
 		If AppConfig.GetVersionNumber() >= 8 Then
 			Dim ColumnStyleCategory As New PlainColumn
@@ -55,7 +53,6 @@ Class SettingsForm
 			ColumnStyleDesc.HeaderText = "説明"
 			Me._gridTableStyle.GridColumnStyles.Add(ColumnStyleDesc)
 		End If
-		g.Dispose()
 	End Sub
 
 	Friend Overrides Sub AddSeriesRow(ByVal ind As Integer, ByVal key As String)

@@ -136,7 +136,7 @@ Class LockMonitorForm
         ' header 71.2 px wide gives 72 + 16 = 88. That value is only used in the current_query
         ' width sum.
         Dim transaction_column_style As RightAlignedColumn
-        Dim transaction_column_style991 As PlainColumn
+        Dim virtual_transaction_column_style As PlainColumn
         Dim sizeF_work As SizeF
 
         Dim transaction_column_width As Integer = 0
@@ -150,14 +150,14 @@ Class LockMonitorForm
             transaction_column_width = Convert.ToInt32(Math.Ceiling(sizeF_work.Width) + 16)
             Me._gridTableStyle.GridColumnStyles.Add(transaction_column_style)
         Else
-            transaction_column_style991 = New PlainColumn()
-            transaction_column_style991.MappingName = "transaction"
-            transaction_column_style991.HeaderText = "仮想トランID"
-            transaction_column_style991.NullText = ""
+            virtual_transaction_column_style = New PlainColumn()
+            virtual_transaction_column_style.MappingName = "transaction"
+            virtual_transaction_column_style.HeaderText = "仮想トランID"
+            virtual_transaction_column_style.NullText = ""
 
-            sizeF_work = gr.MeasureString(transaction_column_style991.HeaderText, Me._grid.Font)
+            sizeF_work = gr.MeasureString(virtual_transaction_column_style.HeaderText, Me._grid.Font)
             transaction_column_width = Convert.ToInt32(Math.Ceiling(sizeF_work.Width) + 16)
-            Me._gridTableStyle.GridColumnStyles.Add(transaction_column_style991)
+            Me._gridTableStyle.GridColumnStyles.Add(virtual_transaction_column_style)
         End If
 
 
@@ -179,7 +179,6 @@ Class LockMonitorForm
 
 
         Dim mode_column_style As PlainColumn
-        Dim mode_column_width As Integer = 0
 
         mode_column_style = New PlainColumn()
         mode_column_style.MappingName = "mode"
@@ -244,7 +243,6 @@ Class LockMonitorForm
                                                    transaction_column_width - _
                                                    mode_column_style.Width - _
                                                    granted_column_style.Width - _
-                                                   mode_column_width - _
                                                    16)
         gr.Dispose()
 
@@ -306,9 +304,9 @@ Class BufferCacheForm
 
     'グリッドのスタイル設定時のカラムの追加設定
     Friend Overrides Sub DefineColumns()
-        Dim column_style_application As PlainColumn
+        Dim column_style_relname As PlainColumn
         Dim column_style_relkind As PlainColumn
-        Dim column_style_database As PlainColumn
+        Dim column_style_nspname As PlainColumn
 
         Dim column_style_buffers As RightAlignedColumn
         Dim column_style_usage As RightAlignedColumn
@@ -331,15 +329,15 @@ Class BufferCacheForm
         ' Added first, so the colour indicator stays the leftmost column.
         Me._gridTableStyle.GridColumnStyles.Add(New ColorIndicatorColumn(Me._grid))
 
-        column_style_database = New PlainColumn()
-        column_style_database.MappingName = "nspname"
-        column_style_database.HeaderText = "スキーマ"
-        Me._gridTableStyle.GridColumnStyles.Add(column_style_database)
+        column_style_nspname = New PlainColumn()
+        column_style_nspname.MappingName = "nspname"
+        column_style_nspname.HeaderText = "スキーマ"
+        Me._gridTableStyle.GridColumnStyles.Add(column_style_nspname)
 
-        column_style_application = New PlainColumn()
-        column_style_application.MappingName = "relname"
-        column_style_application.HeaderText = "オブジェクト"
-        Me._gridTableStyle.GridColumnStyles.Add(column_style_application)
+        column_style_relname = New PlainColumn()
+        column_style_relname.MappingName = "relname"
+        column_style_relname.HeaderText = "オブジェクト"
+        Me._gridTableStyle.GridColumnStyles.Add(column_style_relname)
 
         column_style_relkind = New PlainColumn()
         column_style_relkind.MappingName = "relkind"

@@ -32,7 +32,7 @@ Friend Class RightAlignedColumn
         Dim boundsF As RectangleF
         Dim sf As StringFormat
         Dim CellValue As String
-        CellValue = fb(Me.GetColumnValueAtRow(source, rowNum))
+        CellValue = FormatCellValue(Me.GetColumnValueAtRow(source, rowNum))
 
         sf = New StringFormat
 
@@ -64,7 +64,7 @@ Friend Class RightAlignedColumn
     ''' <summary>
     ''' The cell text: NullText for a null value, otherwise the value in the column's Format.
     ''' </summary>
-    Private Function fb(ByVal value As Object) As String
+    Private Function FormatCellValue(ByVal value As Object) As String
         If value Is Nothing OrElse IsDBNull(value) Then Return Me.NullText
         If TypeOf value Is IFormattable AndAlso Me.Format <> "" Then
             Return CType(value, IFormattable).ToString(Me.Format, Me.FormatInfo)
@@ -94,12 +94,12 @@ Friend Class ColorIndicatorColumn
         TextBox.BackColor = AppConfig.SelectionColor
     End Sub
 
-    Friend Sub New(ByVal DataGridEvent As DataGrid)
+    Friend Sub New(ByVal grid As DataGrid)
 
         Me.New()
-        Dim gra As Graphics = DataGridEvent.CreateGraphics()
+        Dim gra As Graphics = grid.CreateGraphics()
         ' The width fits the dash and one space in the grid font.
-        Me.Width = Convert.ToInt32(Math.Ceiling(gra.MeasureString("－ ", DataGridEvent.Font).Width))
+        Me.Width = Convert.ToInt32(Math.Ceiling(gra.MeasureString("－ ", grid.Font).Width))
         gra.Dispose()
     End Sub
 
