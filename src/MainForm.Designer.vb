@@ -6,7 +6,7 @@ Partial Class MainForm
     Private menuItem2 As System.Windows.Forms.MenuItem
     Private mnuWindowTileHorizontal As System.Windows.Forms.MenuItem
     Private splTree As System.Windows.Forms.Splitter
-    Private mnuOptionOpt As System.Windows.Forms.MenuItem
+    Private mnuToolsOptions As System.Windows.Forms.MenuItem
     Private mnuTools As System.Windows.Forms.MenuItem
     Private mnuViewByObject As System.Windows.Forms.MenuItem
     Private menuItem5 As System.Windows.Forms.MenuItem
@@ -21,7 +21,7 @@ Partial Class MainForm
     Private mnuWindowCascade As System.Windows.Forms.MenuItem
     Private mnuFile As System.Windows.Forms.MenuItem
     Private cmMain As System.Windows.Forms.ContextMenu
-    Private miHelpFir As System.Windows.Forms.MenuItem
+    Private mnuHelpContents As System.Windows.Forms.MenuItem
     Private mnuWindowArrangeIcons As System.Windows.Forms.MenuItem
     Private tbarMain As System.Windows.Forms.ToolBar
     Private mnuWindowTileVertical As System.Windows.Forms.MenuItem
@@ -50,10 +50,10 @@ Partial Class MainForm
 		Me.mnuHelp = New System.Windows.Forms.MenuItem
 		Me.menuItem5 = New System.Windows.Forms.MenuItem
 		Me.mnuTools = New System.Windows.Forms.MenuItem
-		Me.mnuOptionOpt = New System.Windows.Forms.MenuItem
+		Me.mnuToolsOptions = New System.Windows.Forms.MenuItem
 		Me.splTree = New System.Windows.Forms.Splitter
 		Me.mnuViewByObject = New System.Windows.Forms.MenuItem
-		Me.miHelpFir = New System.Windows.Forms.MenuItem
+		Me.mnuHelpContents = New System.Windows.Forms.MenuItem
 		Me.SuspendLayout()
 		'
 		'mnuWindowCloseAll
@@ -87,12 +87,12 @@ Partial Class MainForm
 		Me.mnuWindowArrangeIcons.Visible = False
 		AddHandler Me.mnuWindowArrangeIcons.Click, AddressOf Me.mnuWindowArrangeIcons_Click
 		'
-		'miHelpFir
+		'mnuHelpContents
 		'
-		Me.miHelpFir.Index = 0
-		Me.miHelpFir.Shortcut = System.Windows.Forms.Shortcut.F1
-		Me.miHelpFir.Text = "目次(&C)"
-		AddHandler Me.miHelpFir.Click, AddressOf Me.showFirstHelp
+		Me.mnuHelpContents.Index = 0
+		Me.mnuHelpContents.Shortcut = System.Windows.Forms.Shortcut.F1
+		Me.mnuHelpContents.Text = "目次(&C)"
+		AddHandler Me.mnuHelpContents.Click, AddressOf Me.showHelpContents
 		'
 		'cmMain
 		'
@@ -126,7 +126,7 @@ Partial Class MainForm
 		'mnuHelp
 		'
 		Me.mnuHelp.Index = 4
-		Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.miHelpFir, Me.menuItem5, Me.mnuHelpAbout})
+		Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuHelpContents, Me.menuItem5, Me.mnuHelpAbout})
 		Me.mnuHelp.Text = "ヘルプ(&H)"
 		'
 		'sbarMain
@@ -168,7 +168,7 @@ Partial Class MainForm
 		Me.mnuEditCopy.Index = 0
 		Me.mnuEditCopy.Shortcut = System.Windows.Forms.Shortcut.CtrlC
 		Me.mnuEditCopy.Text = "コピー(&C)"
-		AddHandler Me.mnuEditCopy.Click, AddressOf Me.copyashtml_clicked
+		AddHandler Me.mnuEditCopy.Click, AddressOf Me.copy_clicked
 		'
 		'mnuWindow
 		'
@@ -191,14 +191,14 @@ Partial Class MainForm
 		'mnuTools
 		'
 		Me.mnuTools.Index = 2
-		Me.mnuTools.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuOptionOpt})
+		Me.mnuTools.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuToolsOptions})
 		Me.mnuTools.Text = "ツール(&T)"
 		'
-		'mnuOptionOpt
+		'mnuToolsOptions
 		'
-		Me.mnuOptionOpt.Index = 0
-		Me.mnuOptionOpt.Text = "オプション(&O)..."
-		AddHandler Me.mnuOptionOpt.Click, AddressOf Me.open_options
+		Me.mnuToolsOptions.Index = 0
+		Me.mnuToolsOptions.Text = "オプション(&O)..."
+		AddHandler Me.mnuToolsOptions.Click, AddressOf Me.open_options
 		'
 		'splTree
 		'

@@ -20,7 +20,7 @@ Friend Class MainForm
         Me.Icon = CType(AppConfig.Resources.GetObject("icon"), Icon)
 
         'フォント
-        setfont()
+        LoadOptions()
 
         'これで動き始める前に大分メモリを食いきる 
         GC.Collect()
@@ -235,7 +235,7 @@ Friend Class MainForm
 	''' always builds GridFont, starting from the form's own font with its size converted to whole
 	''' points.
 	''' </summary>
-	Private Sub setfont()
+	Private Sub LoadOptions()
 		Dim fname As String
 		Dim fsize As Int32
 		Dim xpdmain As XPathDocument
@@ -372,7 +372,7 @@ Friend Class MainForm
 	''' When focus is not inside an MDI child, the cast throws InvalidCastException and nothing is
 	''' copied. Copy is late-bound and called only on the listed text controls.
 	''' </summary>
-	Private Sub copyashtml_clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub copy_clicked(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim actfrm As Form
         Dim actctrl As Object
         Try
@@ -393,7 +393,7 @@ Friend Class MainForm
 	''' The help page is named after the active view's ResourceKey. With no active child, the member
 	''' access throws and the welcome page is shown.
 	''' </summary>
-	Private Sub showFirstHelp(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub showHelpContents(ByVal sender As System.Object, ByVal e As System.EventArgs)
 		Dim filename As String
 		Try
 			Dim winactive As MonitorFormBase = CType(Me.ActiveMdiChild, MonitorFormBase)

@@ -45,8 +45,6 @@ Friend MustInherit Class MonitorFormBase
     ''' <summary>サブフォームの生成と取得</summary>
     Friend Shared Function GetOrCreateView(ByVal item As AppConfig.GraphRequest) As MonitorFormBase
         ' Openしているサブフォームのいずれかがすでにアイテムを表示していればそのサブフォームを返す
-        Dim aIncludeFLG As Boolean = False
-        Dim aResult As MonitorFormBase
         Dim aExistedSubform As MonitorFormBase
         ' Every MDI child of the main form is cast to MonitorFormBase here, so a child of any
         ' other form type makes this loop throw InvalidCastException.
@@ -54,37 +52,34 @@ Friend MustInherit Class MonitorFormBase
             ' Whether a request counts as already shown depends on how GraphRequest implements
             ' Equals.
             If aExistedSubform.TargetKey.Equals(item) Then
-                aIncludeFLG = True
                 aExistedSubform.Activate()
                 ' An existing window is brought to the front and returned, so one item never
                 ' gets two windows.
                 Return aExistedSubform
             End If
         Next
-        If (aIncludeFLG = False) Then
-            ' 存在しなければ新しいインスタンスを生成する
-            If (item.Category = "LSettings") Then
-                Return New SettingsForm(item)
-            ElseIf (item.Category = "GPhysicalBlocksRead" OrElse
-                    item.Category = "GLogicalBlocksRead") Then
-                Return New BlockReadForm(item)
-            ElseIf (item.Category = "GCacheHitRatio") Then
-                Return New CacheHitRatioForm(item)
-            ElseIf (item.Category = "GBackends") Then
-                Return New SessionCountView(item)
-            ElseIf (item.Category = "LSessionActivity") Then
-                Return New SessionActivityForm(item)
-            ElseIf (item.Category = "LLock") Then
-                Return New LockMonitorForm(item)
-            ElseIf (item.Category = "GBgwriter") Then
-                Return New BgWriterForm(item)
-            ElseIf (item.Category = "LBufferCache") Then
-                Return New BufferCacheForm(item)
-            End If
+        ' 存在しなければ新しいインスタンスを生成する
+        If (item.Category = "LSettings") Then
+            Return New SettingsForm(item)
+        ElseIf (item.Category = "GPhysicalBlocksRead" OrElse
+                item.Category = "GLogicalBlocksRead") Then
+            Return New BlockReadForm(item)
+        ElseIf (item.Category = "GCacheHitRatio") Then
+            Return New CacheHitRatioForm(item)
+        ElseIf (item.Category = "GBackends") Then
+            Return New SessionCountView(item)
+        ElseIf (item.Category = "LSessionActivity") Then
+            Return New SessionActivityForm(item)
+        ElseIf (item.Category = "LLock") Then
+            Return New LockMonitorForm(item)
+        ElseIf (item.Category = "GBgwriter") Then
+            Return New BgWriterForm(item)
+        ElseIf (item.Category = "LBufferCache") Then
+            Return New BufferCacheForm(item)
         End If
         ' A category not matched above reaches this line and returns Nothing, so callers must
         ' handle a null result.
-        Return aResult
+        Return Nothing
     End Function
 
     ''' <summary>コネクションを取得</summary>

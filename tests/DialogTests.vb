@@ -61,7 +61,7 @@ Public Class DialogTests
         Try
             Dim pressF1 As Action(Of Form) = Sub(f) GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {New Message(), Keys.F1})
             Dim expected As New List(Of String)
-            Dim contents As MenuItem = CType(Field(AppConfig.MainForm, "miHelpFir"), MenuItem)
+            Dim contents As MenuItem = CType(Field(AppConfig.MainForm, "mnuHelpContents"), MenuItem)
             Run(Sub() contents.PerformClick())
             expected.Add("welcome.html")
             Dim views As String(,) = {{"LSettings", "testdb"}, {"LSessionActivity", "testdb"}, {"LLock", "testdb"}, {"LBufferCache", "testdb"},
