@@ -268,9 +268,9 @@ Partial Class LoginForm
         Me.cboAlias.Size = New System.Drawing.Size(136, 20)
         Me.cboAlias.Sorted = True
         Me.cboAlias.TabIndex = 3
-        AddHandler Me.cboAlias.KeyUp, AddressOf Me.cboPrivate_KeyUp
-        AddHandler Me.cboAlias.SelectedIndexChanged, AddressOf Me.cboPrivate_SelectedIndexChanged
-        AddHandler Me.cboAlias.Leave, AddressOf Me.cboPrivate_Leave
+        AddHandler Me.cboAlias.KeyUp, AddressOf Me.cboAlias_KeyUp
+        AddHandler Me.cboAlias.SelectedIndexChanged, AddressOf Me.cboAlias_SelectedIndexChanged
+        AddHandler Me.cboAlias.Leave, AddressOf Me.cboAlias_Leave
         '
         'pnlSSL
         '

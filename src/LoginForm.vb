@@ -3,7 +3,7 @@ Option Explicit On
 Partial Friend Class LoginForm
     Inherits System.Windows.Forms.Form
 
-    Private Const MC_MAXLOADSTRING As Integer = 512
+    Private Const MC_EXPANDEDWIDTH As Integer = 512
     ''' <summary>
     ''' A relative name, resolved against the process's current directory.
     ''' </summary>
@@ -11,7 +11,7 @@ Partial Friend Class LoginForm
 
     Private cn As Npgsql.NpgsqlConnection
 
-    Private fChanged As Boolean
+    Private fKeepOpen As Boolean
 
     Friend Sub New()
         MyBase.New()
@@ -61,12 +61,12 @@ Partial Friend Class LoginForm
                                  Handles MyBase.Closing
         ' Keeps the dialog open after a failed login or a validation message. cmdLogin_Click
         ' closes the dialog after every try, with OK only when the login succeeded. Resetting
-        ' BaseConnectionString matters because cmdLogin_Click only appends to it. Clearing fChanged lets
-        ' the next close, such as Cancel, go through.
-        e.Cancel = Me.fChanged
-        If Me.fChanged Then
+        ' BaseConnectionString matters because cmdLogin_Click only appends to it. Clearing fKeepOpen
+        ' lets the next close, such as Cancel, go through.
+        e.Cancel = Me.fKeepOpen
+        If Me.fKeepOpen Then
             AppConfig.BaseConnectionString = ""
-            Me.fChanged = False
+            Me.fKeepOpen = False
         End If
     End Sub
 
@@ -117,10 +117,8 @@ Partial Friend Class LoginForm
             ' ",ユーザー,ホスト名", and Substring(1) drops the first comma for the message. The password
             ' is optional and is never listed.
             If sMsg.Length = 0 Then
-                Dim col As New System.Data.DataColumn
-                col.ColumnName = AppConfig.LoginDatabase
-                ' The connection string is BaseConnectionString followed by the database part, for example
-                ' "User Id=postgres;Password=x;Server=db1;Port=5432;SSL Mode=Require;Pooling=False;Database=template1;".
+                ' The connection string is BaseConnectionString followed by the database part, for
+                ' example "User Id=postgres;Password=x;Server=db1;Port=5432;SSL Mode=Require;Pooling=False;Database=template1;".
                 ' An empty database field adds nothing.
                 cn.ConnectionString = AppConfig.BaseConnectionString & sDB
                 cn.Open()                       '接続
@@ -130,7 +128,7 @@ Partial Friend Class LoginForm
                 Dim cmCT As New Npgsql.NpgsqlCommand
                 AppConfig.VersionText = cn.ServerVersion.ToString 'PGSQL Versionの取得
                 cmCT.Connection = cn
-                fChanged = False
+                fKeepOpen = False
                 'Netの場合のサーバーサイドの文字コードをShift-JISに設定する。
                 cmCT.CommandText = "set client_encoding=SJIS;"
                 ' A failure to set the client encoding is swallowed, and the login still counts as
@@ -146,7 +144,7 @@ Partial Friend Class LoginForm
                                                     "Error", _
                                                     System.Windows.Forms.MessageBoxButtons.OK, _
                                                     System.Windows.Forms.MessageBoxIcon.Exclamation)
-                Me.fChanged = True
+                Me.fKeepOpen = True
             End If
         Catch io As System.IO.IOException
             ' Any IOException during the connect is reported to the user as a missing password.
@@ -154,7 +152,7 @@ Partial Friend Class LoginForm
                                                     "Error", _
                                                     System.Windows.Forms.MessageBoxButtons.OK, _
                                                     System.Windows.Forms.MessageBoxIcon.Exclamation)
-            fChanged = True
+            fKeepOpen = True
         Catch ne As Npgsql.NpgsqlException
             Dim iEx As Exception = ne.InnerException
             If iEx Is Nothing Then
@@ -219,8 +217,8 @@ Partial Friend Class LoginForm
                                                     System.Windows.Forms.MessageBoxIcon.Hand)
                 End If
             End If
-            ' Every failure path sets fChanged so that the Closing handler keeps the form open.
-            Me.fChanged = True
+            ' Every failure path sets fKeepOpen so that the Closing handler keeps the form open.
+            Me.fKeepOpen = True
         Catch se As System.Net.Sockets.SocketException
             Select Case se.ErrorCode
                 'WinSock.h
@@ -242,14 +240,14 @@ Partial Friend Class LoginForm
                                             System.Windows.Forms.MessageBoxButtons.OK, _
                                             System.Windows.Forms.MessageBoxIcon.Hand)
             End Select
-            Me.fChanged = True
+            Me.fKeepOpen = True
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.ToString)
-            Me.fChanged = True
+            Me.fKeepOpen = True
         Finally
             Me.Cursor = System.Windows.Forms.Cursors.Default
             ' A failed try closes too, so that the Closing handler keeps the dialog open.
-            If Me.fChanged Then Me.Close()
+            If Me.fKeepOpen Then Me.Close()
         End Try
     End Sub
 
@@ -263,8 +261,8 @@ Partial Friend Class LoginForm
             Me.cboAlias.Focus()
         Else
             Me.pnlDetail.Visible = True
-            ' Expanded width is MC_MAXLOADSTRING, 512.
-            Me.Width = LoginForm.MC_MAXLOADSTRING
+            ' Expanded width is MC_EXPANDEDWIDTH, 512.
+            Me.Width = LoginForm.MC_EXPANDEDWIDTH
             Me.cmdDetail.Text = "<"
             Me.txtHostName.Focus()
         End If
@@ -303,7 +301,7 @@ Partial Friend Class LoginForm
 
     End Sub
 
-    Private Function loadBaseDataTolBoxes() As Boolean
+    Private Function loadAliasToBoxes() As Boolean
         'svconfig.xmlから値を読みこんでコントロールにセットする処理
         Dim xpDOC As System.Xml.XPath.XPathDocument
         Using xrDOC As System.Xml.XmlReader = System.Xml.XmlReader.Create(LoginForm.MC_CONFIGFILENAME)
@@ -322,7 +320,7 @@ Partial Friend Class LoginForm
             xpN.MoveNext()                              'aliasの要素に移動
             xpN.Current.MoveToFirstChild()              'aliasの子要素に移動
             ' Child elements are read in file order, and each element name matches the Tag of the
-            ' control that setAttrubuteOn wrote it from.
+            ' control that appendAliasElements wrote it from.
             Do
                 Select Case xpN.Current.Name                'user/password/host/port/databse/protocol/ssl
                     Case "user"
@@ -336,7 +334,7 @@ Partial Friend Class LoginForm
                     Case "database"
                         Me.txtDB.Text = xpN.Current.Value
                     Case "ssl"
-                        ' "True" is exactly the text that setAttrubuteOn writes. SSL is applied
+                        ' "True" is exactly the text that appendAliasElements writes. SSL is applied
                         ' only while pnlSSL is enabled.
                         If xpN.Current.Value = "True" And Me.pnlSSL.Enabled Then
                             Me.chkSSL.Checked = True
@@ -353,23 +351,22 @@ Partial Friend Class LoginForm
         End Try
     End Function
 
-    Private Sub cboPrivate_SelectedIndexChanged(ByVal sender As Object, _
+    Private Sub cboAlias_SelectedIndexChanged(ByVal sender As Object, _
                                                 ByVal e As System.EventArgs)
-        Me.loadBaseDataTolBoxes()
+        Me.loadAliasToBoxes()
     End Sub
 
-    Private Sub cboPrivate_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cboAlias_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.SelectAliasByText(Me.cboAlias)
     End Sub
 
-    Private Sub cboPrivate_KeyUp(ByVal sender As Object, _
+    Private Sub cboAlias_KeyUp(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.KeyEventArgs)
         Me.selectItemOnEnter(Me.cboAlias, e)
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim xeKeys As System.Xml.XmlElement
-        Dim xaKeys As System.Xml.XmlAttribute
         Dim xdDOC As New System.Xml.XmlDocument 'コンフィグファイル全体
         Dim xeAlias As System.Xml.XmlElement    'エイリアス
         Dim xeAliases As System.Xml.XmlElement  'エイリアス一覧
@@ -401,7 +398,7 @@ Partial Friend Class LoginForm
                         End If
                         xeAlias = xdDOC.CreateElement("alias")
                         xeAlias.SetAttribute("name", Me.cboAlias.Text)
-                        Me.setAttrubuteOn(Me.pnlInput, xeKeys, xdDOC, xeAlias)
+                        Me.appendAliasElements(Me.pnlInput, xeKeys, xdDOC, xeAlias)
                         xeAliases.AppendChild(xeAlias)
                         xdDOC.Save(LoginForm.MC_CONFIGFILENAME)
 
@@ -415,7 +412,6 @@ Partial Friend Class LoginForm
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.ToString)
         Finally
-            xaKeys = Nothing
             xeKeys = Nothing
             xeAlias = Nothing
             xeAliases = Nothing
@@ -428,7 +424,7 @@ Partial Friend Class LoginForm
     ''' saved; this covers a collapsed pnlDetail, a disabled pnlUser and a disabled pnlSSL. Element
     ''' names come from each control's Tag.
     ''' </summary>
-    Private Sub setAttrubuteOn(ByVal pnl As System.Windows.Forms.Panel, _
+    Private Sub appendAliasElements(ByVal pnl As System.Windows.Forms.Panel, _
                                ByVal attrKeys As System.Xml.XmlElement, _
                                ByVal xdDOC As System.Xml.XmlDocument, _
                                ByVal attrItems As System.Xml.XmlElement)
@@ -470,7 +466,7 @@ Partial Friend Class LoginForm
                             attrItems.AppendChild(attrKeys)
                         End If
                     Case "Panel"
-                        setAttrubuteOn(ctrl, attrKeys, xdDOC, attrItems)
+                        appendAliasElements(ctrl, attrKeys, xdDOC, attrItems)
                 End Select
             Next
         End If
